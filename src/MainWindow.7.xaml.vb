@@ -1,0 +1,4 @@
+Partial Public Class MainWindow
+    Inherits Fluent.RibbonWindow
+
+End Class

@@ -1,0 +1,37 @@
+''' <summary>
+''' Both the symbol and the rate are strings. The rate must be parsed before any calculation, and
+''' its format is not checked here.
+''' </summary>
+Public Class Waehrung
+    Private _Symbol As String
+    Private _Kurs As String
+
+    Sub New(ByVal Symbol As String, ByVal Kurs As String)
+        _Symbol = Symbol
+        _Kurs = Kurs
+    End Sub
+
+    ''' <summary>
+    ''' Das Symbol der Währung
+    ''' </summary>
+    Public Property Waehrungssymbol As String
+        Get
+            Return _Symbol
+        End Get
+        Set(value As String)
+            _Symbol = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Der Umrechnungskurs der Währung zum Euro
+    ''' </summary>
+    Public Property Waehrungskurs As String
+        Get
+            Return _Kurs
+        End Get
+        Set(value As String)
+            _Kurs = value
+        End Set
+    End Property
+End Class
