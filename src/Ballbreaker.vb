@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Windows.Forms
 Public Class Game_BallBreaker
     Dim blocks As New List(Of Block)
     Dim balls As New List(Of Ball)
@@ -245,7 +247,7 @@ Public Class Game_BallBreaker
 
         Dim g As Graphics = e.Graphics
         g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-        g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
+        g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
         g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
 

@@ -63,9 +63,9 @@ Public Class CalendarPrint
         ' Underscores in the returned stamp are shown as colons.
         e.Graphics.DrawString("CheckoutDesk - Alle Termine - " & GetDateTime(DateFormat.DateAndTime).Replace("_", ":"), New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
         y += 30
-        e.Graphics.DrawString("Beginn", New Font("Segoe UI", 12, FontStyle.Bold), Brushes.Black, New Point(20, y))
-        e.Graphics.DrawString("Bezeichnung", New Font("Segoe UI", 12, FontStyle.Bold), Brushes.Black, New Point(300, y))
-        e.Graphics.DrawString("Ende", New Font("Segoe UI", 12, FontStyle.Bold), Brushes.Black, New Point(600, y))
+        e.Graphics.DrawString("Beginn", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(20, y))
+        e.Graphics.DrawString("Bezeichnung", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(300, y))
+        e.Graphics.DrawString("Ende", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(600, y))
         y += 20
         ' If neither option is checked, only the headings are printed.
         If RadioButton1.IsChecked = True Then

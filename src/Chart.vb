@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
 <Serializable()> _
 Public Class Chart
@@ -64,7 +66,7 @@ Public Class Chart
     End Enum
     Private Sub PictureBoxChart_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBoxChart.Paint
         With e.Graphics
-            .TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
+            .TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
         End With
         
         ' A transparent BackColor, which the designer sets, leaves the background undrawn.

@@ -531,11 +531,11 @@ Public Class Database_Ticket
         Dim g As Graphics = e.Graphics
 
         'Header'
-        g.DrawString("CheckoutDesk - Ticketdatenbank - " & GetDateTime(DateFormat.DateAndTime).Replace("_", ":") & " - Seite " & (PageNumber + 1).ToString & "/" & (Pages + 1).ToString, New Font("Segoe UI", 12, FontStyle.Italic), Brushes.Black, New Point(20, yAktuell))
+        g.DrawString("CheckoutDesk - Ticketdatenbank - " & GetDateTime(DateFormat.DateAndTime).Replace("_", ":") & " - Seite " & (PageNumber + 1).ToString & "/" & (Pages + 1).ToString, New Font("Segoe UI", 12, System.Drawing.FontStyle.Italic), Brushes.Black, New Point(20, yAktuell))
         yAktuell += 30
-        g.DrawString("ID", New Font("Segoe UI", 12, FontStyle.Bold), Brushes.Black, New Point(20, yAktuell))
-        g.DrawString("Status", New Font("Segoe UI", 12, FontStyle.Bold), Brushes.Black, New Point(250, yAktuell))
-        g.DrawString("Kunde", New Font("Segoe UI", 12, FontStyle.Bold), Brushes.Black, New Point(500, yAktuell))
+        g.DrawString("ID", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(20, yAktuell))
+        g.DrawString("Status", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(250, yAktuell))
+        g.DrawString("Kunde", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(500, yAktuell))
         yAktuell += 20
 
         Dim i As Int32 = 0

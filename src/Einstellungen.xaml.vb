@@ -3,7 +3,6 @@ Imports System.Data.Odbc
 Imports System.Drawing
 Imports System.Drawing.Printing
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class Einstellungen
     Inherits System.Windows.Window
     Implements System.Windows.Markup.IComponentConnector
@@ -43,7 +42,6 @@ Partial Public Class Einstellungen
     ''' field to Nothing detaches them.
     ''' </summary>
     Friend WithEvents TabControl1 As System.Windows.Controls.TabControl
-    Friend WithEvents TabItem_Allgemein As System.Windows.Controls.TabItem
     Friend WithEvents TabControl2 As System.Windows.Controls.TabControl
     Friend WithEvents TabItem_Allgemein_Programm As System.Windows.Controls.TabItem
     Friend WithEvents GroupBox2 As System.Windows.Controls.GroupBox
@@ -67,103 +65,26 @@ Partial Public Class Einstellungen
     Friend WithEvents Image2 As System.Windows.Controls.Image
     Friend WithEvents TextBlock_DoesntExist As System.Windows.Controls.TextBlock
     Friend WithEvents TabItem_Allgemein_Variablen As System.Windows.Controls.TabItem
-    Friend WithEvents TextBlock9 As System.Windows.Controls.TextBlock
-    Friend WithEvents cb_Waehrung As System.Windows.Controls.ComboBox
-    Friend WithEvents TextBlock10 As System.Windows.Controls.TextBlock
     ''' <summary>
     ''' Value on the toolkit's IntegerUpDown is a Nullable(Of Integer) and becomes Nothing when the
     ''' box is cleared, so every read needs a fallback. The same holds for the other IntegerUpDown
     ''' fields here.
     ''' </summary>
-    Friend WithEvents UD_KritPBest As Xceed.Wpf.Toolkit.IntegerUpDown
-    Friend WithEvents UD_RNr As Xceed.Wpf.Toolkit.IntegerUpDown
-    Friend WithEvents TextBlock11 As System.Windows.Controls.TextBlock
     ''' <summary>
     ''' DecimalUpDown.Value is a Nullable(Of Decimal) as well, so an emptied percentage comes back
     ''' as Nothing, not as zero.
     ''' </summary>
-    Friend WithEvents DecimalUpDown_AutoRabProzent As Xceed.Wpf.Toolkit.DecimalUpDown
-    Friend WithEvents CheckBox_AutoRab As System.Windows.Controls.CheckBox
-    Friend WithEvents TextBlock5 As System.Windows.Controls.TextBlock
-    Friend WithEvents GroupBox9 As System.Windows.Controls.GroupBox
-    Friend WithEvents Label1 As System.Windows.Controls.Label
     ''' <summary>
     ''' Tax rates are entered as free text, so reading them means parsing a string that may be
     ''' empty, non-numeric, or written with the current culture's decimal separator.
     ''' </summary>
-    Friend WithEvents txt_MwSt_A As System.Windows.Controls.TextBox
-    Friend WithEvents Label2 As System.Windows.Controls.Label
-    Friend WithEvents txt_MwSt_B As System.Windows.Controls.TextBox
-    Friend WithEvents Label3 As System.Windows.Controls.Label
-    Friend WithEvents txt_MwSt_C As System.Windows.Controls.TextBox
-    Friend WithEvents Label4 As System.Windows.Controls.Label
-    Friend WithEvents txt_MwSt_D As System.Windows.Controls.TextBox
-    Friend WithEvents TabItem_Allgemein_Standardtext As System.Windows.Controls.TabItem
-    Friend WithEvents TextBox_Prefix As System.Windows.Controls.TextBox
-    Friend WithEvents TextBox_ProzRabBez As System.Windows.Controls.TextBox
-    Friend WithEvents ListBox_Text_ManuellerAufpreis As System.Windows.Controls.ListBox
-    Friend WithEvents Button_AddText_ManuellerAufpreis As System.Windows.Controls.Button
-    Friend WithEvents Button_RemoveText_ManuellerAufpreis As System.Windows.Controls.Button
-    Friend WithEvents ListBox_Text_ManuellerPreisnachlass As System.Windows.Controls.ListBox
-    Friend WithEvents Button_AddText_ManuellerPreisnachlass As System.Windows.Controls.Button
-    Friend WithEvents Button_RemoveText_ManuellerPreisnachlass As System.Windows.Controls.Button
-    Friend WithEvents TabItem_Benutzer As System.Windows.Controls.TabItem
-    Friend WithEvents GroupBox6 As System.Windows.Controls.GroupBox
-    Friend WithEvents TextBox_Benutzername As System.Windows.Controls.TextBox
-    Friend WithEvents Label5 As System.Windows.Controls.Label
-    Friend WithEvents TextBox_Password As System.Windows.Controls.TextBox
-    Friend WithEvents Label6 As System.Windows.Controls.Label
-    Friend WithEvents ComboBox_Rang As System.Windows.Controls.ComboBox
-    Friend WithEvents Label7 As System.Windows.Controls.Label
-    Friend WithEvents Button_Add As System.Windows.Controls.Button
-    Friend WithEvents GroupBox7 As System.Windows.Controls.GroupBox
-    Friend WithEvents CheckBox_Storno As System.Windows.Controls.CheckBox
-    Friend WithEvents CheckBox_DBS As System.Windows.Controls.CheckBox
-    Friend WithEvents CheckBox_Stat As System.Windows.Controls.CheckBox
-    Friend WithEvents CheckBox_Chat As System.Windows.Controls.CheckBox
-    Friend WithEvents GroupBox_UserAccounts As System.Windows.Controls.GroupBox
-    Friend WithEvents ListView_Benutzer As System.Windows.Controls.ListView
-    Friend WithEvents CM_BenutzerOptions As System.Windows.Controls.ContextMenu
-    Friend WithEvents BenutzerName As System.Windows.Controls.MenuItem
-    Friend WithEvents BenutzerKennwort As System.Windows.Controls.MenuItem
-    Friend WithEvents BarcodeErstellenHinweis As System.Windows.Controls.MenuItem
-    Friend WithEvents BarcodeErstellenName As System.Windows.Controls.MenuItem
-    Friend WithEvents BarcodeErstellenPasswort As System.Windows.Controls.MenuItem
-    Friend WithEvents BenutzerKeyPass As System.Windows.Controls.MenuItem
-    Friend WithEvents BenutzerLöschen As System.Windows.Controls.MenuItem
-    Friend WithEvents Button_BenutzerOptions As System.Windows.Controls.Button
-    Friend WithEvents CheckBox_KeyPass As System.Windows.Controls.CheckBox
-    Friend WithEvents CheckBox_KeyPassLogOut As System.Windows.Controls.CheckBox
-    Friend WithEvents TabItem_Netzwerk As System.Windows.Controls.TabItem
-    Friend WithEvents RadioButton_Network_Disable As System.Windows.Controls.RadioButton
-    Friend WithEvents RadioButton_Network_Enable As System.Windows.Controls.RadioButton
     ''' <summary>
     ''' A Hyperlink is an inline text element rather than a control. Outside a navigation host it
     ''' does not navigate on its own, so clicking it does only what a handler on this field does.
     ''' </summary>
-    Friend WithEvents HyperlinkODBC As System.Windows.Documents.Hyperlink
-    Friend WithEvents TextBox_Network_DSN As System.Windows.Controls.TextBox
     ''' <summary>
     ''' The limit is plain text as well, so it has to be parsed and checked before it is used.
     ''' </summary>
-    Friend WithEvents TextBox_Network_Limit As System.Windows.Controls.TextBox
-    Friend WithEvents CheckBox_UseTableShortcutsFromDB As System.Windows.Controls.CheckBox
-    Friend WithEvents CheckBox_UseProductShortcutsFromDB As System.Windows.Controls.CheckBox
-    Friend WithEvents CheckBox_AutoRefresh_DB As System.Windows.Controls.CheckBox
-    Friend WithEvents Button_Network_Test As System.Windows.Controls.Button
-    Friend WithEvents Button_Network_ConfigureSQLServer As System.Windows.Controls.Button
-    Friend WithEvents TabItem_Hardware As System.Windows.Controls.TabItem
-    Friend WithEvents TabControl_Hardware As System.Windows.Controls.TabControl
-    Friend WithEvents rb_KassenladeInaktiv As System.Windows.Controls.RadioButton
-    Friend WithEvents rb_KassenladeStandardsignal As System.Windows.Controls.RadioButton
-    Friend WithEvents cb_KassenladePort As System.Windows.Controls.ComboBox
-    Friend WithEvents cb_KassenladeUserstring As System.Windows.Controls.CheckBox
-    Friend WithEvents txt_KassenladeString As System.Windows.Controls.TextBox
-    Friend WithEvents rb_KassenladeBondrucker As System.Windows.Controls.RadioButton
-    Friend WithEvents rb_KassenladeBondruckerDriver As System.Windows.Controls.RadioButton
-    Friend WithEvents buttonKassenladeDrucker As System.Windows.Controls.Button
-    Friend WithEvents rb_KassenladeBondruckerDirect As System.Windows.Controls.RadioButton
-    Friend WithEvents ComboBox_KassenladeBondrucker_DirectPort As System.Windows.Controls.ComboBox
     Friend WithEvents rb_KassenladeProgramm As System.Windows.Controls.RadioButton
     Friend WithEvents buttonKassenladeProgramm As System.Windows.Controls.Button
     Friend WithEvents cb_KassenladePara As System.Windows.Controls.CheckBox
@@ -277,9 +198,4 @@ Partial Public Class Einstellungen
     Friend WithEvents TextBlock_Header As System.Windows.Controls.TextBlock
     Friend WithEvents Image1 As System.Windows.Controls.Image
 
-    ''' <summary>
-    ''' This is set the first time InitializeComponent runs, so the markup is loaded into this
-    ''' window only once.
-    ''' </summary>
-    Private _contentLoaded As Boolean
 End Class

@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Windows.Forms
 Public Class Game_MrWormLite
     Dim wormlist As New List(Of Vector2)
     Dim PlayerPos As New Vector2(100, 100)

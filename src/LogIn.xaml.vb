@@ -201,11 +201,11 @@ Public Class LogIn
     Private Sub DbConnStateChanged(ByVal state As ConnectionState)
         If state = ConnectionState.Open Then
             Button_ReconnectDb.Visibility = Windows.Visibility.Collapsed
-            Image_DBConnection.Source = New Imaging.BitmapImage(New Uri("pack://application:,,,/CheckoutDesk;component/Images/Daten/database-ok.png"))
+            Image_DBConnection.Source = New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/CheckoutDesk;component/Images/Daten/database-ok.png"))
             Image_DBConnection.ToolTip = "Datenbankverbindung aktiv."
         Else
             Button_ReconnectDb.Visibility = Windows.Visibility.Visible
-            Image_DBConnection.Source = New Imaging.BitmapImage(New Uri("pack://application:,,,/CheckoutDesk;component/Images/Daten/database-fail.png"))
+            Image_DBConnection.Source = New System.Windows.Media.Imaging.BitmapImage(New Uri("pack://application:,,,/CheckoutDesk;component/Images/Daten/database-fail.png"))
             Image_DBConnection.ToolTip = "Keine Verbindung zum Datenbankserver."
         End If
     End Sub

@@ -111,8 +111,8 @@ Partial Public Class MainWindow
             My.Settings.Kb_Lock_Active = kb.islocked
         End If
         My.Settings.Km_Locked = km.islocked
-        My.Settings.Last_Size = New Drawing.Size(MainInstance.Width, MainInstance.Height)
-        My.Settings.Last_Point = New Drawing.Point(MainInstance.Left, MainInstance.Top)
+        My.Settings.Last_Size = New System.Drawing.Size(MainInstance.Width, MainInstance.Height)
+        My.Settings.Last_Point = New System.Drawing.Point(MainInstance.Left, MainInstance.Top)
         If MainInstance.WindowState = WindowState.Maximized Then
             My.Settings.Fullscreen = True
         Else
@@ -309,7 +309,7 @@ Partial Public Class MainWindow
         If My.Settings.Fullscreen Then
             Me.WindowState = WindowState.Maximized
         End If
-        Printerfont = New Drawing.Font(My.Settings.Bon_FontFamily, CSng(My.Settings.Bon_FontSize))
+        Printerfont = New System.Drawing.Font(My.Settings.Bon_FontFamily, CSng(My.Settings.Bon_FontSize))
         ' Index 0 is the executable itself. Extensions are matched without regard to case, each
         ' matching argument opens its own window, and unknown ones are ignored.
         For s As Integer = 1 To Environment.GetCommandLineArgs.Count - 1
