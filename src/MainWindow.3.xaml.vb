@@ -52,8 +52,6 @@ Partial Public Class MainWindow
 
 #Region "Jumpliste löschen"
 
-    Private WithEvents myJumpList As Shell.JumpList
-
     Private Sub createJumpListItems()
         Dim myJumpTask As New Shell.JumpTask()
         Shell.JumpList.SetJumpList(Application.Current, myJumpList)
@@ -67,6 +65,7 @@ Partial Public Class MainWindow
             .ApplicationPath = System.Reflection.Assembly.GetEntryAssembly.Location()
             .Arguments = "ocd"
         End With
+        myJumpList.JumpItems.Add(myJumpTask)
         myJumpList.Apply()
     End Sub
 

@@ -26,7 +26,6 @@ Partial Public Class MainWindow
     Private lastclipboardtext As String = ""
     Private myJumpList As New System.Windows.Shell.JumpList
     Private ContextMenuStrip_NotifyIcon As New Windows.Forms.ContextMenuStrip
-    Private Item_OpenCashDrawer As New Windows.Forms.ToolStripMenuItem("Kassenlade auswerfen")
 
     Public Sub New()
         InitializeComponent()
