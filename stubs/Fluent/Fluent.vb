@@ -143,9 +143,23 @@ Public Class DropDownButton
     Inherits MenuItem
 End Class
 
-''' <summary>A drop-down button that also raises Click for itself.</summary>
+''' <summary>
+''' A button that raises Click for itself; its items (menu items) are in a menu that opens on a
+''' right click, so their clicks stay their own.
+''' </summary>
+<ContentProperty("Items")>
 Public Class SplitButton
-    Inherits DropDownButton
+    Inherits Button
+
+    Public Sub New()
+        ContextMenu = New ContextMenu
+    End Sub
+
+    Public ReadOnly Property Items As ItemCollection
+        Get
+            Return ContextMenu.Items
+        End Get
+    End Property
 End Class
 
 ''' <summary>The application menu: a plain content control.</summary>
