@@ -333,6 +333,37 @@ Partial Public Class MainWindow
         CurrentChatWindow.ScrollToLastItem()
         CurrentChatWindow.TextBox_Message.Focus()
     End Sub
+
+    ''' <summary>How many chat messages and customer requests the server held at the last tick.</summary>
+    Private ChatCount, SpecialMessagesCount As Integer
+    Private NetMessagesCounted As Boolean = False
+
+    ''' <summary>
+    ''' Each tick of the server timer fetches the chat messages and customer requests that came in
+    ''' since the last tick: a message of another till or any request shows its notice in the
+    ''' ribbon, and an open chat or request window shows them. The first tick only counts what is
+    ''' already there.
+    ''' </summary>
+    Private Sub NetMessages_Tick(sender As Object, e As EventArgs) Handles timer_refreshbills_from_server.Tick
+        If GlobalDbConnection Is Nothing OrElse GlobalDbConnection.State <> ConnectionState.Open Then Exit Sub
+        Dim chat = New MessageControl(GlobalDbConnection).getMessagesSince(ChatCount)
+        Dim requests = New SpecialMessagesControl(GlobalDbConnection).getMessagesSince(SpecialMessagesCount)
+        If NetMessagesCounted Then
+            If chat.Exists(Function(m) m.Name <> Environment.MachineName) Then ShowNetMessage(buttonChat)
+            If requests.Count > 0 Then ShowNetMessage(buttonCustomerHelp)
+        End If
+        NetMessagesCounted = True
+        ChatCount += chat.Count
+        SpecialMessagesCount += requests.Count
+        If chat.Count > 0 AndAlso CurrentChatWindow IsNot Nothing AndAlso Not CurrentChatWindow.window_closed Then CurrentChatWindow.RefreshMessages()
+        If requests.Count > 0 AndAlso CurrentNetworkCustomerInfo IsNot Nothing AndAlso Not CurrentNetworkCustomerInfo.window_closed Then CurrentNetworkCustomerInfo.RefreshMessages()
+    End Sub
+
+    Private Sub ShowNetMessage(button As Fluent.Button)
+        button.Visibility = Windows.Visibility.Visible
+        Separator_NetworkInfos.Visibility = Windows.Visibility.Visible
+        RibbonGroup_NetMessages.Visibility = Windows.Visibility.Visible
+    End Sub
 #End Region
 
 #Region "[Datum&Uhrzeit]"
