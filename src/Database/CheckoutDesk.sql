@@ -182,3 +182,12 @@ CREATE TABLE IF NOT EXISTS spezialnachricht (
   erstellt DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP,
   PRIMARY KEY (record_id)
 ) DEFAULT CHARSET=utf8mb4;
+
+-- The chat between the tills, in the order it was sent.
+CREATE TABLE IF NOT EXISTS nachricht (
+  id INT NOT NULL AUTO_INCREMENT,
+  clientname VARCHAR(255) NOT NULL DEFAULT '',
+  text TEXT NOT NULL DEFAULT '',
+  zeitpunkt VARCHAR(64) NOT NULL DEFAULT '',
+  PRIMARY KEY (id)
+) DEFAULT CHARSET=utf8mb4;

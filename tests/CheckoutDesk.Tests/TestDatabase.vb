@@ -2,7 +2,7 @@
 Friend Module TestDatabase
     ' Every table but rechnungsnummer, whose one row CreateTables makes.
     Private ReadOnly Tables As String() = {"produkt", "kunde", "ticket", "gutschein", "benutzer", "rechnung", "rechnung_produkt", "alte_rechnung",
-                                           "alte_rechnung_produkt", "sammelrechnung", "sammelrechnung_produkt", "schnellzugriff", "tischuebersicht", "spezialnachricht"}
+                                           "alte_rechnung_produkt", "sammelrechnung", "sammelrechnung_produkt", "schnellzugriff", "tischuebersicht", "spezialnachricht", "nachricht"}
 
     ''' <summary>Opens the database, creates the tables as the settings window does and empties them.</summary>
     Function OpenEmpty() As OdbcConnection
