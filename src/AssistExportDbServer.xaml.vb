@@ -1,7 +1,7 @@
 Imports System.Data.Odbc
 
 ''' <summary>
-''' Netzwerk-Export: replaces this till's products, customers, tickets and vouchers with the
+''' "Daten vom Server laden": replaces this till's products, customers, tickets and vouchers with the
 ''' database server's and saves them to the working directory.
 ''' </summary>
 Public Class AssistExportDbServer
@@ -19,7 +19,7 @@ Public Class AssistExportDbServer
         End If
         ExportFromDbServer(GlobalDbConnection)
         AutoSaveDatabases(My.Settings.WorkingDirectory)
-        MessageBox.Show("Die Daten des Datenbankservers wurden übernommen.", "Netzwerk-Export", MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show("Die Daten des Datenbankservers wurden übernommen.", "Daten vom Server laden", MessageBoxButton.OK, MessageBoxImage.Information)
         DialogResult = True
     End Sub
 End Class

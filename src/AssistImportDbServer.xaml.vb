@@ -1,6 +1,6 @@
 Imports System.Data.Odbc
 
-''' <summary>Netzwerk-Import: copies this till's products, customers, tickets and vouchers to the database server.</summary>
+''' <summary>"Daten auf den Server laden": copies this till's products, customers, tickets and vouchers to the database server.</summary>
 Public Class AssistImportDbServer
     Private GlobalDbConnection As OdbcConnection
 
@@ -15,7 +15,7 @@ Public Class AssistImportDbServer
             Exit Sub
         End If
         ImportToDbServer(GlobalDbConnection)
-        MessageBox.Show("Die Daten wurden auf den Datenbankserver übertragen.", "Netzwerk-Import", MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show("Die Daten wurden auf den Datenbankserver übertragen.", "Daten auf den Server laden", MessageBoxButton.OK, MessageBoxImage.Information)
         DialogResult = True
     End Sub
 End Class
