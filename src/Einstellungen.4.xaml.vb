@@ -431,4 +431,40 @@ Partial Public Class Einstellungen
         updController.releaseFilter.checkForAlpha = False
     End Sub
 
+    ''' <summary>
+    ''' Zeigt den Barcode des markierten Benutzers; inhalt macht aus dem Benutzer den Text des Barcodes.
+    ''' </summary>
+    Private Sub BenutzerBarcode(ByVal inhalt As Func(Of Benutzer, String))
+        If ListView_Benutzer.SelectedItems.Count = 1 Then
+            Dim bcde As New Barcode_erstellen
+            bcde.Show()
+            bcde.txtstring.Text = inhalt(DirectCast(ListView_Benutzer.SelectedItem, Benutzer))
+            bcde.Button2.PerformClick()
+        Else
+            MessageBox.Show("Bitte markieren Sie genau 1 Benutzer, um einen Barcode zu erstellen.", "Ungültige Auswahl", MessageBoxButton.OK, MessageBoxImage.Exclamation)
+        End If
+    End Sub
+
+    Private Sub BarcodeErstellenHinweis_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenHinweis.Click
+        BenutzerBarcode(Function(b) b.BenutzerName)
+    End Sub
+
+    Private Sub BarcodeErstellenName_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenName.Click
+        BenutzerBarcode(Function(b) b.BenutzerName & ":" & b.BenutzerPasswort)
+    End Sub
+
+    Private Sub BarcodeErstellenPasswort_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenPasswort.Click
+        BenutzerBarcode(Function(b) b.BenutzerPasswort)
+    End Sub
+
+    ''' <summary>
+    ''' Wählt das Programm, das die Kassenlade im Modus 3 öffnet.
+    ''' </summary>
+    Private Sub buttonKassenladeProgramm_Click(sender As Object, e As RoutedEventArgs) Handles buttonKassenladeProgramm.Click
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "Programme (*.exe)|*.exe|Alle Dateien (*.*)|*.*"
+        ofd.FileName = My.Settings.KassenladeProgramm
+        If ofd.ShowDialog() = True Then My.Settings.KassenladeProgramm = ofd.FileName
+    End Sub
+
 End Class

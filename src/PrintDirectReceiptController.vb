@@ -6,18 +6,29 @@ Imports System.IO.Ports
 
 Public Class PrintDirectReceiptController
 
-    Dim sp As New SerialPort
+    ''' <summary>
+    ''' A SerialPort, or a StreamWriter where Port is no serial port; both take Write and WriteLine.
+    ''' </summary>
+    Dim sp As Object
 
+    ''' <summary>
+    ''' A Port that SerialPort.GetPortNames does not list is opened as a file and gets the same
+    ''' bytes; Baud does not apply to it. Under Mono this takes a terminal device, which its
+    ''' SerialPort cannot open (the tests use a pseudo-terminal).
+    ''' </summary>
     Public Sub New(Port As String, Baud As Integer)
-        ' Serielle Verbindung öffnen
-        sp.PortName = Port
-        sp.BaudRate = Baud
-
         ' Default is the system ANSI code page, so each umlaut goes out as one byte instead of the
         ' two bytes UTF-8 would send.
-        sp.Encoding = System.Text.Encoding.Default
-
-        sp.Open()
+        If SerialPort.GetPortNames().Contains(Port) Then
+            ' Serielle Verbindung öffnen
+            Dim serial As New SerialPort(Port, Baud)
+            serial.Encoding = System.Text.Encoding.Default
+            serial.Open()
+            sp = serial
+        Else
+            ' NewLine is LF, as on a SerialPort.
+            sp = New IO.StreamWriter(New IO.FileStream(Port, IO.FileMode.Open, IO.FileAccess.Write), System.Text.Encoding.Default) With {.AutoFlush = True, .NewLine = vbLf}
+        End If
 
         ' Bondrucker initialisieren
         sp.Write(ChrW(27) & "@")
@@ -65,6 +76,13 @@ Public Class PrintDirectReceiptController
 
         If FeedLines = 0 Then Exit Sub
         Feed(FeedLines)
+    End Sub
+
+    ''' <summary>
+    ''' Druckt das im Drucker gespeicherte Logo (NV-Bild 1, FS p)
+    ''' </summary>
+    Public Sub PrintLogo()
+        sp.Write(ChrW(28) & "p" & ChrW(1) & ChrW(0))
     End Sub
 
     ''' <summary>
