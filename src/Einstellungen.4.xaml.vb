@@ -467,4 +467,22 @@ Partial Public Class Einstellungen
         If ofd.ShowDialog() = True Then My.Settings.KassenladeProgramm = ofd.FileName
     End Sub
 
+    ''' <summary>
+    ''' Wählt das Logo, das Belege oben drucken (Bon_Logo_Active, Voucher_LogoActive).
+    ''' </summary>
+    Private Sub buttonLogo_Click(sender As Object, e As RoutedEventArgs) Handles buttonLogo.Click
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "Bilder (*.png;*.jpg;*.bmp;*.gif)|*.png;*.jpg;*.bmp;*.gif"
+        If ofd.ShowDialog() = True Then My.Settings.Bon_Logo = ofd.FileName
+    End Sub
+
+    ''' <summary>
+    ''' Wählt die Schrift der Belege; SaveSettings speichert sie in Bon_FontFamily und Bon_FontSize.
+    ''' </summary>
+    Private Sub buttonSchriftart_Click(sender As Object, e As RoutedEventArgs) Handles buttonSchriftart.Click
+        Dim fd As New System.Windows.Forms.FontDialog
+        fd.Font = Printerfont
+        If fd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then Printerfont = fd.Font
+    End Sub
+
 End Class
