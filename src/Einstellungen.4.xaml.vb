@@ -431,4 +431,58 @@ Partial Public Class Einstellungen
         updController.releaseFilter.checkForAlpha = False
     End Sub
 
+    ''' <summary>
+    ''' Zeigt den Barcode des markierten Benutzers; inhalt macht aus dem Benutzer den Text des Barcodes.
+    ''' </summary>
+    Private Sub BenutzerBarcode(ByVal inhalt As Func(Of Benutzer, String))
+        If ListView_Benutzer.SelectedItems.Count = 1 Then
+            Dim bcde As New Barcode_erstellen
+            bcde.Show()
+            bcde.txtstring.Text = inhalt(DirectCast(ListView_Benutzer.SelectedItem, Benutzer))
+            bcde.Button2.PerformClick()
+        Else
+            MessageBox.Show("Bitte markieren Sie genau 1 Benutzer, um einen Barcode zu erstellen.", "Ungültige Auswahl", MessageBoxButton.OK, MessageBoxImage.Exclamation)
+        End If
+    End Sub
+
+    Private Sub BarcodeErstellenHinweis_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenHinweis.Click
+        BenutzerBarcode(Function(b) b.BenutzerName)
+    End Sub
+
+    Private Sub BarcodeErstellenName_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenName.Click
+        BenutzerBarcode(Function(b) b.BenutzerName & ":" & b.BenutzerPasswort)
+    End Sub
+
+    Private Sub BarcodeErstellenPasswort_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenPasswort.Click
+        BenutzerBarcode(Function(b) b.BenutzerPasswort)
+    End Sub
+
+    ''' <summary>
+    ''' Wählt das Programm, das die Kassenlade im Modus 3 öffnet.
+    ''' </summary>
+    Private Sub buttonKassenladeProgramm_Click(sender As Object, e As RoutedEventArgs) Handles buttonKassenladeProgramm.Click
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "Programme (*.exe)|*.exe|Alle Dateien (*.*)|*.*"
+        ofd.FileName = My.Settings.KassenladeProgramm
+        If ofd.ShowDialog() = True Then My.Settings.KassenladeProgramm = ofd.FileName
+    End Sub
+
+    ''' <summary>
+    ''' Wählt das Logo, das Belege oben drucken (Bon_Logo_Active, Voucher_LogoActive).
+    ''' </summary>
+    Private Sub buttonLogo_Click(sender As Object, e As RoutedEventArgs) Handles buttonLogo.Click
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "Bilder (*.png;*.jpg;*.bmp;*.gif)|*.png;*.jpg;*.bmp;*.gif"
+        If ofd.ShowDialog() = True Then My.Settings.Bon_Logo = ofd.FileName
+    End Sub
+
+    ''' <summary>
+    ''' Wählt die Schrift der Belege; SaveSettings speichert sie in Bon_FontFamily und Bon_FontSize.
+    ''' </summary>
+    Private Sub buttonSchriftart_Click(sender As Object, e As RoutedEventArgs) Handles buttonSchriftart.Click
+        Dim fd As New System.Windows.Forms.FontDialog
+        fd.Font = Printerfont
+        If fd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then Printerfont = fd.Font
+    End Sub
+
 End Class
