@@ -13,8 +13,6 @@ Partial Public Module GlobalModule
     Public AdvancedInputBox_Result As String = ""
     ''' <summary>The customer last picked in SelectCustomer.</summary>
     Public KundeWaehlenResult As Kunde
-    ''' <summary>The receipt font (Bon_FontFamily, Bon_FontSize).</summary>
-    Public Printerfont As System.Drawing.Font
     ''' <summary>The pending lines of all bills that the bill overview (ru) shows.</summary>
     Public RechnungsuebersichtItems As New List(Of RechnungsuebersichtItem)
 
