@@ -6,7 +6,7 @@ Imports System.Windows.Media
 Imports System.ComponentModel
 Imports System.Data.Odbc
 
-Public Class Database_Voucher
+Partial Public Class Database_Voucher
     Inherits System.Windows.Window
 
 #Region "Extend glass over window for blur (http://www.dreamincode.net/forums/topic/250136-using-aero-glass-with-wpf/)"
@@ -808,84 +808,4 @@ Public Class Database_Voucher
     Private Sub Button_Options_Search_Click(sender As Object, e As RoutedEventArgs) Handles Button_Options_Search.Click
         CM_Options_Search.IsOpen = Not CM_Options_Search.IsOpen
     End Sub
-
-    Friend WithEvents TabControl1 As System.Windows.Controls.TabControl
-    Friend WithEvents TabItem1 As System.Windows.Controls.TabItem
-    Friend WithEvents ListViewVoucherDatabase As System.Windows.Controls.ListView
-    Friend WithEvents CM_Options As System.Windows.Controls.ContextMenu
-    Friend WithEvents SpringeVonKunde As System.Windows.Controls.MenuItem
-    Friend WithEvents SpringeFuerKunde As System.Windows.Controls.MenuItem
-    Friend WithEvents BarcodeErstellen As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_RemoveZeros As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_Print As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_PrintForCustomer As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_PrintPreview As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_PrintPreviewCustomer As System.Windows.Controls.MenuItem
-    Friend WithEvents GutscheinBearbeiten As System.Windows.Controls.MenuItem
-    Friend WithEvents GutscheinLöschen As System.Windows.Controls.MenuItem
-    Friend WithEvents Button_SortID As System.Windows.Controls.Button
-    Friend WithEvents TextBlock_SortID As System.Windows.Controls.TextBlock
-    Friend WithEvents Column_Price As System.Windows.Controls.TextBlock
-    Friend WithEvents Button_SortGuthaben As System.Windows.Controls.Button
-    Friend WithEvents TextBlock_SortCredit As System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlock_Info As System.Windows.Controls.TextBlock
-    Friend WithEvents Button_Options As System.Windows.Controls.Button
-    Friend WithEvents TabItem4 As System.Windows.Controls.TabItem
-    Friend WithEvents ListViewVoucherDatabaseSearch As System.Windows.Controls.ListView
-    Friend WithEvents CM_Options_Search As System.Windows.Controls.ContextMenu
-    Friend WithEvents SpringeVonKunde2 As System.Windows.Controls.MenuItem
-    Friend WithEvents SpringeFuerKunde2 As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_Print_Search As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_PrintForCustomer_Search As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_PrintPreview_Search As System.Windows.Controls.MenuItem
-    Friend WithEvents CM_PrintPreviewCustomer_Search As System.Windows.Controls.MenuItem
-    Friend WithEvents GutscheinBearbeitenSearch As System.Windows.Controls.MenuItem
-    Friend WithEvents GutscheinLöschenSearch As System.Windows.Controls.MenuItem
-    Friend WithEvents Button_SortSearchID As System.Windows.Controls.Button
-    Friend WithEvents TextBlock_SortIDSearch As System.Windows.Controls.TextBlock
-    Friend WithEvents Column_Price2 As System.Windows.Controls.TextBlock
-    Friend WithEvents Button_SortSearchGuthaben As System.Windows.Controls.Button
-    Friend WithEvents TextBlock_SortCreditSearch As System.Windows.Controls.TextBlock
-    Friend WithEvents TextBlock_InfoSearch As System.Windows.Controls.TextBlock
-    Friend WithEvents TextBox_SearchKeyword As System.Windows.Controls.TextBox
-    Friend WithEvents TextBlock1 As System.Windows.Controls.TextBlock
-    Friend WithEvents Button_Options_Search As System.Windows.Controls.Button
-    Friend WithEvents TabItem2 As System.Windows.Controls.TabItem
-    Friend WithEvents txt_id As System.Windows.Controls.TextBox
-    Friend WithEvents lbl_id As System.Windows.Controls.Label
-    Friend WithEvents txt_betrag As System.Windows.Controls.TextBox
-    Friend WithEvents lbl_name As System.Windows.Controls.Label
-    Friend WithEvents lbl_price As System.Windows.Controls.Label
-    Friend WithEvents lbl_desc As System.Windows.Controls.Label
-    Friend WithEvents btn_add As System.Windows.Controls.Button
-    Friend WithEvents lbl_lager As System.Windows.Controls.Label
-    Friend WithEvents btn_getnextid As System.Windows.Controls.Button
-    Friend WithEvents Image1 As System.Windows.Controls.Image
-    Friend WithEvents cb_vonKunde As System.Windows.Controls.ComboBox
-    Friend WithEvents TextBox_Ausgestellt As System.Windows.Controls.TextBox
-    Friend WithEvents cb_fuerKunde As System.Windows.Controls.ComboBox
-    Friend WithEvents TextBox_Eingelöst As System.Windows.Controls.TextBox
-    Friend WithEvents Button_generateAusgestellt As System.Windows.Controls.Button
-    Friend WithEvents Image2 As System.Windows.Controls.Image
-    Friend WithEvents Button_generateEingeloest As System.Windows.Controls.Button
-    Friend WithEvents Image3 As System.Windows.Controls.Image
-    Friend WithEvents CheckBox_Massengutschein As System.Windows.Controls.CheckBox
-    Friend WithEvents TabItem3 As System.Windows.Controls.TabItem
-    Friend WithEvents txt_betrag2 As System.Windows.Controls.TextBox
-    Friend WithEvents lbl_price2 As System.Windows.Controls.Label
-    Friend WithEvents lbl_desc2 As System.Windows.Controls.Label
-    Friend WithEvents lbl_lager2 As System.Windows.Controls.Label
-    Friend WithEvents cb_vonKunde2 As System.Windows.Controls.ComboBox
-    Friend WithEvents TextBox_Ausgestellt2 As System.Windows.Controls.TextBox
-    Friend WithEvents cb_fuerKunde2 As System.Windows.Controls.ComboBox
-    Friend WithEvents TextBox_Eingelöst2 As System.Windows.Controls.TextBox
-    Friend WithEvents btn_edit As System.Windows.Controls.Button
-    Friend WithEvents btn_delete As System.Windows.Controls.Button
-    Friend WithEvents cb_id As System.Windows.Controls.ComboBox
-    Friend WithEvents Button1 As System.Windows.Controls.Button
-    Friend WithEvents Image4 As System.Windows.Controls.Image
-    Friend WithEvents Button2 As System.Windows.Controls.Button
-    Friend WithEvents Image5 As System.Windows.Controls.Image
-    Friend WithEvents CheckBox_Massengutschein2 As System.Windows.Controls.CheckBox
-    Friend WithEvents ToggleButton1 As System.Windows.Controls.Primitives.ToggleButton
 End Class

@@ -34,4 +34,12 @@ Public Class Waehrung
             _Kurs = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' Converts betrag from one currency into another over their rates to the euro (1 € = Kurs
+    ''' units), so 10 € into a currency of rate "1,1" give 11. The rates are read in the current culture.
+    ''' </summary>
+    Public Shared Function Umrechnen(ByVal betrag As Double, ByVal von As Waehrung, ByVal nach As Waehrung) As Double
+        Return betrag / CDbl(von.Waehrungskurs) * CDbl(nach.Waehrungskurs)
+    End Function
 End Class
