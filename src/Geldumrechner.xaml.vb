@@ -5,7 +5,7 @@
 Public Class Geldumrechner
     Public window_closed As Boolean = False
     Private Waehrungen As New List(Of Waehrung)
-    Private ReadOnly datei As String = My.Settings.WorkingDirectory & "\Waehrungen.cdw"
+    Private ReadOnly datei As String = IO.Path.Combine(My.Settings.WorkingDirectory, "Waehrungen.cdw")
 
     Private Sub Geldumrechner_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         If My.Computer.FileSystem.FileExists(datei) Then

@@ -5,7 +5,7 @@
 ''' </summary>
 Public Class Tagesabschluss
     Private Sub Tagesabschluss_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Dim datei As String = My.Settings.WorkingDirectory & "\Tagesabschluss.cdta"
+        Dim datei As String = IO.Path.Combine(My.Settings.WorkingDirectory, "Tagesabschluss.cdta")
         Dim heute As String = GetDateTime(DateFormat.DateOnly)
         Dim stand As New List(Of String)
         If My.Computer.FileSystem.FileExists(datei) Then
