@@ -164,9 +164,17 @@ Public Class PrintingTests
         Assert.True(tcsetattr(slave, 0, termios) = 0)
         Try
             senden(slavePfad)
-            Dim puffer(4095) As Byte
-            Dim n As Integer = ReadFd(master, puffer, New IntPtr(puffer.Length)).ToInt32()
-            Dim text As String = System.Text.Encoding.GetEncoding(28591).GetString(puffer, 0, Math.Max(n, 0))
+            ' The terminal may hand the bytes over in several pieces: read until none follow.
+            Dim puffer(4095) As Byte, text As String = ""
+            For leer As Integer = 0 To 4
+                Dim n As Integer = ReadFd(master, puffer, New IntPtr(puffer.Length)).ToInt32()
+                If n > 0 Then
+                    text &= System.Text.Encoding.GetEncoding(28591).GetString(puffer, 0, n)
+                    leer = 0
+                Else
+                    Threading.Thread.Sleep(20)
+                End If
+            Next
             Return If(text.StartsWith(ChrW(&HEF) & ChrW(&HBB) & ChrW(&HBF)), text.Substring(3), text)
         Finally
             CloseFd(slave)
