@@ -1,3 +1,5 @@
+Imports System.Data.Odbc
+
 ''' <summary>
 ''' The window-bound part of GlobalModule: the main window, the windows that exist once, and the
 ''' state of the session that every window shares.
@@ -32,4 +34,146 @@ Partial Public Module GlobalModule
     Public cdbs As Database_Customer
     Public tdbs As Database_Ticket
     Public vdbs As Database_Voucher
+
+    ''' <summary>
+    ''' Fragt über LogIn_Admin nach einem Chefkonto.
+    ''' </summary>
+    ''' <param name="Anims">False, wenn das Fenster das Hauptfenster nicht weichzeichnen soll (LogIn).</param>
+    ''' <returns>True, wenn sich ein Chef angemeldet hat.</returns>
+    Public Function GetAdminRights(ByVal Owner As Window, ByVal DbConnection As OdbcConnection, ByVal Anims As Boolean) As Boolean
+        Dim la As New LogIn_Admin(Anims)
+        la.GlobalDbConnection = DbConnection
+        la.Owner = Owner
+        Return la.ShowDialog() = True
+    End Function
+
+    ''' <summary>
+    ''' Fordert den Benutzer über einer Eingabemaske zum Eingeben einer Zeichenkette auf.
+    ''' </summary>
+    ''' <param name="Caption">Die Überschrift des Fensters.</param>
+    ''' <param name="DefaultText">Der standardmäßig ausgefüllte Text, in der Text-Eingabe.</param>
+    ''' <returns>Gibt die eingegebene Zeichenkette zurück oder gibt "" zurück, wenn der Benutzer drückt auf Abbrechen drückte.</returns>
+    Public Function Show_AdvancedInputBox(ByVal Caption As String, ByVal DefaultText As String) As String
+        Dim w As New AdvancedInputBox()
+        w.Label_Caption.Text = Caption
+        w.TextBox_Eingabe.Text = DefaultText
+        w.Owner = MainInstance
+        ' Cancel returns "", so callers cannot tell an empty entry from a cancel. The text comes
+        ' from AdvancedInputBox_Result, not from the text box.
+        Return If(w.ShowDialog() = True, AdvancedInputBox_Result, "")
+    End Function
+
+    ''' <summary>
+    ''' Zeigt einen Hinweis über dem Symbol im Infobereich.
+    ''' </summary>
+    Public Sub ShowBalloon(ByVal Title As String, ByVal Text As String, ByVal Icon As Forms.ToolTipIcon)
+        MainInstance.ni.ShowBalloonTip(5000, Title, Text, Icon)
+    End Sub
+
+    ''' <returns>True, wenn ein Drucker dieses Namens installiert ist.</returns>
+    Public Function PrinterExists(ByVal PrinterName As String) As Boolean
+        For Each p As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
+            If p = PrinterName Then Return True
+        Next
+        Return False
+    End Function
+
+    ''' <returns>Der Index in Screen.AllScreens des Bildschirms, auf dem die Mitte des Fensters liegt; sonst der des Hauptbildschirms.</returns>
+    Public Function get_screen(ByVal Left As Integer, ByVal Top As Integer, ByVal Height As Integer, ByVal Width As Integer) As Integer
+        Dim middle As New System.Drawing.Point(Left + Width \ 2, Top + Height \ 2)
+        For i As Integer = 0 To Forms.Screen.AllScreens.Length - 1
+            If Forms.Screen.AllScreens(i).Bounds.Contains(middle) Then Return i
+        Next
+        Return Array.IndexOf(Forms.Screen.AllScreens, Forms.Screen.PrimaryScreen)
+    End Function
+
+    ''' <returns>True, wenn Screen.AllScreens einen Bildschirm mit diesem Index hat; ein gespeicherter Index kann veraltet sein.</returns>
+    Public Function IsvalidScreenIndex(ByVal Index As Integer) As Boolean
+        Return Index >= 0 AndAlso Index < Forms.Screen.AllScreens.Length
+    End Function
+
+    ''' <summary>
+    ''' Schaltet ein Fenster zwischen Vollbild auf seinem Bildschirm und einem normalen Fenster um;
+    ''' Locked hält, in welchem der beiden es ist.
+    ''' </summary>
+    Public Sub toggleFullscreen(ByVal w As Window, ByRef Locked As Boolean)
+        If Not Locked Then
+            w.WindowStyle = WindowStyle.None
+            Locked = True
+            Dim s As Integer = get_screen(CInt(w.Left), CInt(w.Top), CInt(w.Height), CInt(w.Width))
+            ' Moving left and up by 2 and growing by 2 keeps the right and bottom edges on the
+            ' screen's own. For example, X 1920 and width 1280 give Left 1918, Width 1282 and a
+            ' right edge at 3200.
+            w.Left = Forms.Screen.AllScreens(s).Bounds.X - 2
+            w.Top = Forms.Screen.AllScreens(s).Bounds.Y - 2
+            w.Height = Forms.Screen.AllScreens(s).Bounds.Height + 2
+            w.Width = Forms.Screen.AllScreens(s).Bounds.Width + 2
+            w.ResizeMode = ResizeMode.NoResize
+        Else
+            ' Leaving fullscreen brings back the border and resizing but keeps the screen-sized
+            ' position and size.
+            Locked = False
+            w.WindowStyle = WindowStyle.SingleBorderWindow
+            w.ResizeMode = ResizeMode.CanResize
+        End If
+    End Sub
+
+    ''' <returns>True, wenn die Dateiendung (z.B. ".cdp") in HKEY_CLASSES_ROOT eingetragen ist.</returns>
+    Public Function IsFileRegisted(ByVal Extension As String) As Boolean
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(Extension)
+            Return key IsNot Nothing
+        End Using
+    End Function
+
+    ''' <returns>True, wenn das Programm mit Administratorrechten läuft.</returns>
+    Public Function IsAdmin() As Boolean
+        Dim principal As New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent())
+        Return principal.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator)
+    End Function
+
+    ''' <summary>
+    ''' Fragt nach dem Herunterladen eines Updates, ob CheckoutDesk jetzt beendet werden soll; das
+    ''' Update wird beim Beenden installiert (apply_update).
+    ''' </summary>
+    Public Function AskForExitAfterUpdate() As Boolean
+        Return MessageBox.Show("Das Update wurde heruntergeladen und wird beim Beenden von CheckoutDesk installiert." & Environment.NewLine & Environment.NewLine & "Möchten Sie CheckoutDesk jetzt beenden?", "Update installieren", MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes
+    End Function
 End Module
+
+''' <summary>
+''' Die Modi des Ziffernblocks, mit den Werten von MainWindow.ziffernblock_mode.
+''' </summary>
+Public Enum Ziffernblock_Modus
+    ''' <summary>Produkt-IDs eingeben.</summary>
+    Einkaufen = 1
+    ''' <summary>Eine Rechnung aus der Liste wählen.</summary>
+    RechnungWechseln = 2
+    ''' <summary>Der Bezahlvorgang: der Ziffernblock schreibt in txt_Gegeben.</summary>
+    TischVerbinden = 3
+End Enum
+
+''' <summary>
+''' Die Hinweistexte unter der Eingabe des Hauptfensters.
+''' </summary>
+Public NotInheritable Class Lang
+    Public Const Eingabe00 As String = "00: Bezahlen"
+    Public Const Eingabe01 As String = "01: Letztes Produkt stornieren"
+    Public Const Eingabe02 As String = "02: Alle Produkte stornieren"
+    Public Const Eingabe03 As String = "03: Markierte Produkte stornieren"
+    Public Const EingabeInfo As String = "Geben Sie eine Produkt-ID oder einen Befehl ein."
+End Class
+
+''' <summary>
+''' Schaltet die Bildschirme aus; jede Maus- oder Tastatureingabe schaltet sie wieder ein.
+''' </summary>
+Public NotInheritable Class TurnMonitorOff
+    Private Declare Function PostMessage Lib "user32.dll" Alias "PostMessageA" (ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As Boolean
+    Private Const HWND_BROADCAST As Integer = &HFFFF
+    Private Const WM_SYSCOMMAND As Integer = &H112
+    Private Const SC_MONITORPOWER As Integer = &HF170
+
+    Public Shared Sub MonitorAusschalten()
+        ' lParam 2 switches the monitors off (1 is low power, -1 on).
+        PostMessage(New IntPtr(HWND_BROADCAST), WM_SYSCOMMAND, New IntPtr(SC_MONITORPOWER), New IntPtr(2))
+    End Sub
+End Class

@@ -61,31 +61,8 @@ Public Class Kundenmonitor
         window_closed = True
     End Sub
 
-    Private Sub toggleFullscreen()
-        If Not locked Then
-            WindowStyle = Windows.WindowStyle.None
-            locked = True
-            Dim screenIndex As Integer = get_screen(Left, Top, Height, Width)
-            ' Moving left and up by 2 and growing by 2 keeps the right and bottom edges on the
-            ' screen's own. For example, X 1920 and width 1280 give Left 1918, Width 1282 and a
-            ' right edge at 3200.
-            Left = Screen.AllScreens(screenIndex).Bounds.X - 2
-            Top = Screen.AllScreens(screenIndex).Bounds.Y - 2
-            Height = Screen.AllScreens(screenIndex).Bounds.Height + 2
-            Width = Screen.AllScreens(screenIndex).Bounds.Width + 2
-            ResizeMode = System.Windows.ResizeMode.NoResize
-        Else
-            ' Leaving fullscreen brings back the border and resizing but keeps the screen-sized
-            ' position and size.
-            locked = False
-            WindowStyle = Windows.WindowStyle.SingleBorderWindow
-            ResizeMode = System.Windows.ResizeMode.CanResize
-
-        End If
-    End Sub
-
     Private Sub Kundenmonitor_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
-        If e.Key = System.Windows.Input.Key.F2 Then toggleFullscreen()
+        If e.Key = System.Windows.Input.Key.F2 Then toggleFullscreen(Me, locked)
     End Sub
 
     Private Sub Kundenmonitor_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
@@ -129,7 +106,7 @@ Public Class Kundenmonitor
     End Sub
 
     Private Sub btnFullscreen_Click(sender As Object, e As RoutedEventArgs) Handles btnFullscreen.Click
-        toggleFullscreen()
+        toggleFullscreen(Me, locked)
     End Sub
 
     Private Sub screensaver_Tick(sender As Object, e As EventArgs) Handles screensaver.Tick

@@ -18,7 +18,7 @@ Public Class Rechnungsuebersicht
 
     Private Sub Rechnungsuebersicht_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
         If e.Key = Input.Key.F2 Then
-            toggleFullscreen()
+            toggleFullscreen(Me, locked)
         End If
     End Sub
 
@@ -119,25 +119,7 @@ Public Class Rechnungsuebersicht
         End If
     End Sub
 
-    Private Sub toggleFullscreen()
-        If locked = False Then
-            Me.WindowStyle = System.Windows.WindowStyle.None
-            locked = True
-            Dim s As Integer = get_screen(CInt(Me.Left), CInt(Me.Top), CInt(Me.Height), CInt(Me.Width))
-            Me.Left = Forms.Screen.AllScreens(s).Bounds.X - 2
-            Me.Top = Forms.Screen.AllScreens(s).Bounds.Y - 2
-            Me.Height = Forms.Screen.AllScreens(s).Bounds.Height + 2
-            Me.Width = Forms.Screen.AllScreens(s).Bounds.Width + 2
-            Me.ResizeMode = Windows.ResizeMode.NoResize
-        Else
-            locked = False
-            Me.WindowStyle = System.Windows.WindowStyle.SingleBorderWindow
-            Me.ResizeMode = Windows.ResizeMode.CanResize
-        End If
-
-    End Sub
-
     Private Sub btnFullscreen_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnFullscreen.Click
-        toggleFullscreen()
+        toggleFullscreen(Me, locked)
     End Sub
 End Class
