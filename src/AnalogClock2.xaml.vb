@@ -33,6 +33,8 @@ Partial Public Class AnalogClock
     Private len_factor_digits As Double = 0.78
     Private width_zeiger_stnd As Double = 1
     Private canvasSize As Size
+    ''' <summary>True while the second hand stands too far and TimerResetSpring runs.</summary>
+    Private springing As Boolean = False
 
 #End Region
 
@@ -236,6 +238,59 @@ Partial Public Class AnalogClock
     Private Sub TimerClock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles TimerClock.Tick
         CalcAndDrawClock()
     End Sub
+
+    Private Sub TimerResetSpring_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles TimerResetSpring.Tick
+        TimerResetSpring.Stop()
+        CalcAndDrawClock()
+        springing = False
+    End Sub
+
+    ''' <summary>
+    ''' Radius und Mittelpunkt aus der aktuellen Größe des Steuerelements
+    ''' </summary>
+    Private Sub RefreshSizes()
+        canvasSize = New Size(ActualWidth, ActualHeight)
+        radius = CInt(Math.Min(canvasSize.Width, canvasSize.Height) / 2)
+        middlePoint = New Point(canvasSize.Width / 2, canvasSize.Height / 2)
+    End Sub
+
+    ''' <summary>
+    ''' Berechnet die Zeiger aus t (ohne UseOwnTime die Systemzeit) und zeichnet die Uhr. Smooth
+    ''' bewegt den Sekundenzeiger mit den Millisekunden; Spring lässt ihn zuerst zu weit springen,
+    ''' TimerResetSpring stellt ihn zurück.
+    ''' </summary>
+    Private Sub CalcAndDrawClock()
+        If Not _UseOwnTime Then
+            t = Date.Now
+        End If
+        Dim sek As Double = t.Second
+        If _RenderingMode = ClockMode.Smooth Then
+            sek += t.Millisecond / 1000.0
+        ElseIf _RenderingMode = ClockMode.Spring AndAlso Not springing Then
+            sek += 0.3
+            springing = True
+            TimerResetSpring.Start()
+        End If
+        Dim min As Double = t.Minute + sek / 60
+        Dim hrs As Double = (t.Hour Mod 12) + min / 60
+
+        ' 6 degrees per second or minute, 30 per hour; the tail of the second hand points the
+        ' other way.
+        sv_sek = ZeigerPunkt(sek * 6, radius * len_factor_sek)
+        stv_sek = ZeigerPunkt(sek * 6 + 180, radius * len_factor_sek_back)
+        sv_min = ZeigerPunkt(min * 6, radius * len_factor_min)
+        sv_hrs = ZeigerPunkt(hrs * 30, radius * len_factor_hrs)
+
+        PictureBoxAnalogueClock_Paint()
+    End Sub
+
+    ''' <summary>
+    ''' Der Punkt im Abstand length vom Mittelpunkt, mit 0 Grad oben und im Uhrzeigersinn wie die
+    ''' Striche in ReCalcZiffernblatt.
+    ''' </summary>
+    Private Function ZeigerPunkt(ByVal angle As Double, ByVal length As Double) As Point
+        Return New Point(Math.Sin(DegToRad(180 - angle)) * length, Math.Cos(DegToRad(180 - angle)) * length) + CType(middlePoint, Vector)
+    End Function
 
     Private Sub PictureBoxAnalogueClock_Paint()
 
