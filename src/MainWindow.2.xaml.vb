@@ -136,6 +136,7 @@ Partial Public Class MainWindow
         Me.KundenzuordnungsGrid.Visibility = Visibility.Collapsed
         KundenzuordnungsGridTextBlock.Text = "[Kein Kunde zugeordnet]"
         currentCustomer = Nothing
+        currentRechnung.Kunde = ""
         ' The bill is stored after the customer reference has been cleared.
         bc.updateBill(currentRechnung.RID, currentRechnung)
 

@@ -53,21 +53,6 @@ Partial Public Class MainWindow
         objComWebBrowser.[GetType]().InvokeMember("Silent", System.Reflection.BindingFlags.SetProperty, Nothing, objComWebBrowser, New Object() {Hide})
     End Sub
     ''' <summary>
-    ''' Fordert den Benutzer über einer Eingabemaske zum Eingeben einer Zeichenkette auf.
-    ''' </summary>
-    ''' <param name="Caption">Die Überschrift des Fensters.</param>
-    ''' <param name="DefaultText">Der standardmäßig ausgefüllte Text, in der Text-Eingabe.</param>
-    ''' <returns>Gibt die eingegebene Zeichenkette zurück oder gibt "" zurück, wenn der Benutzer drückt auf Abbrechen drückte.</returns>
-    Private Function ShowAdvancedInputBox(ByVal Caption As String, ByVal DefaultText As String) As String
-        Dim w As New AdvancedInputBox()
-        w.Label_Caption.Text = Caption
-        w.TextBox_Eingabe.Text = DefaultText
-        w.Owner = Me
-        ' Cancel returns "", so callers cannot tell an empty entry from a cancel. The text comes
-        ' from AdvancedInputBox_Result, not from the text box.
-        Return If(w.ShowDialog() = True, AdvancedInputBox_Result, "")
-    End Function
-    ''' <summary>
     ''' Prüft, ob die Textzwischenablage verändert wurde.
     ''' </summary>
     Private Sub clipboardwatcher_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles clipboardwatcher.Tick
@@ -381,8 +366,8 @@ Partial Public Class MainWindow
     Private nDragPos As New System.Windows.Point
     Private move As Boolean = False
     Private tlayer As Integer = 0
-    Private additionalText As String = ""
-    Private additionalText_original As String = ""
+    Friend additionalText As String = ""
+    Friend additionalText_original As String = ""
     Private schnellzugriff_mode As Integer = 0
     Private layer As Integer = 0
     Private Sub Reset(Optional ByVal hardcore As Boolean = False)

@@ -132,13 +132,7 @@ Public Class register
         objXMLSetting.SetValue("Line1", line1)
         objXMLSetting.SetValue("Line2", line2)
 
-
-        MainInstance.lbl_RegistState.Header = "Produkt ist registriert"
-        MainInstance.lbl_Regist1.Visibility = Windows.Visibility.Visible
-        MainInstance.lbl_Regsit2.Visibility = Windows.Visibility.Visible
-        MainInstance.lbl_Regist1.Text = line1
-        MainInstance.lbl_Regsit2.Text = line2
-        MainInstance.buttonRegistrieren.Visibility = Windows.Visibility.Hidden
+        MainInstance.CheckRegistration()
 
     End Sub
 
