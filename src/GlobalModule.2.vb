@@ -78,6 +78,15 @@ Partial Public Module GlobalModule
         Return False
     End Function
 
+    ''' <summary>
+    ''' Ob ein Text als Produktdaten gespeichert werden kann. Beide Speicher nehmen jeden Text: die
+    ''' Datenbank als Parameter, die Dateien in Anführungszeichen; Beschreibungen dürfen mehrzeilig
+    ''' sein.
+    ''' </summary>
+    Public Function IsCorrectDBString(ByVal Text As String) As Boolean
+        Return True
+    End Function
+
     ''' <returns>Der Index in Screen.AllScreens des Bildschirms, auf dem die Mitte des Fensters liegt; sonst der des Hauptbildschirms.</returns>
     Public Function get_screen(ByVal Left As Integer, ByVal Top As Integer, ByVal Height As Integer, ByVal Width As Integer) As Integer
         Dim middle As New System.Drawing.Point(Left + Width \ 2, Top + Height \ 2)

@@ -5,9 +5,9 @@ Imports System.Data.Odbc
 ''' </summary>
 Partial Public Module GlobalModule
     ''' <summary>
-    ''' Die Arbeit des Programmstarts unter den Fenstern: legt das Arbeitsverzeichnis an (ohne
-    ''' Einstellung unter den Anwendungsdaten, Ordner CheckoutDesk), lädt die lokalen Daten daraus
-    ''' und erstellt, wenn storage_method_db gesetzt ist, die Verbindung zur DSN Network_DSN.
+    ''' Die Arbeit des Programmstarts unter den Fenstern: lädt die lokalen Daten aus dem
+    ''' Arbeitsverzeichnis (ohne Einstellung der Ordner CheckoutDesk unter den Anwendungsdaten) und
+    ''' erstellt, wenn storage_method_db gesetzt ist, die Verbindung zur DSN Network_DSN.
     ''' </summary>
     ''' <returns>Die Verbindung im Datenbankmodus, sonst Nothing. Lässt sie sich nicht öffnen, bleibt
     ''' sie geschlossen, damit "Neu verbinden" es wieder versuchen kann.</returns>
@@ -16,10 +16,7 @@ Partial Public Module GlobalModule
             My.Settings.WorkingDirectory = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CheckoutDesk")
             My.Settings.Save()
         End If
-        IO.Directory.CreateDirectory(My.Settings.WorkingDirectory)
         AutoLoadDatabases(My.Settings.WorkingDirectory)
-        ' Only a finished load lets ExitProgram write the lists back.
-        DatabasesLoaded = True
 
         If Not My.Settings.storage_method_db Then Return Nothing
         Dim conn As New OdbcConnection("DSN=" & My.Settings.Network_DSN)
@@ -50,20 +47,5 @@ Partial Public Module GlobalModule
                 SaveSpecialRechnung2(o & "\" & dateiname, Rechnung)
             Next
         End If
-    End Sub
-
-    ''' <summary>
-    ''' Bucht die Mengen der Produkte vom Lager ab. Ein Bestand "∞" bleibt, und Produkte, die es in
-    ''' der Datenbank nicht gibt, werden übergangen.
-    ''' </summary>
-    Public Sub BucheLagerAb(ByVal DbConnection As OdbcConnection, ByVal Products As List(Of Produkt))
-        Dim pc As New ProductControl(DbConnection)
-        For Each product As Produkt In Products
-            Dim p As Produkt = pc.getProduct(product.ID)
-            If p IsNot Nothing AndAlso p.Lager <> "∞" Then
-                ' Amount is subtracted, so selling 3 units sends a change of -3.
-                pc.updateProductStock(product.ID, -product.Amount)
-            End If
-        Next
     End Sub
 End Module

@@ -320,7 +320,11 @@ Partial Public Class MainWindow
             AddToStatistics(p, p.Amount, Eingeloggter_Benutzer.BenutzerName, payed_method)
         Next
         If CheckBox_BezahlenLager.IsChecked = True Then
-            BucheLagerAb(GlobalDbConnection, currentRechnung.Products)
+            ' ProductControl leaves a stock of "∞" and unknown products alone.
+            Dim pc As New ProductControl(GlobalDbConnection)
+            For Each p As Produkt In currentRechnung.Products
+                pc.updateProductStock(p.ID, -p.Amount)
+            Next
         End If
         If My.Settings.AutoBon Then
             Dim bon As New PrintBill(currentRechnung, currentCustomer, ZuZahlen, additionalText, PrintBill.BillType.Rechnung, payed_method, Date.Now, PrintBill.ForcePrintType.UseDefaults)

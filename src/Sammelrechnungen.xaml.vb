@@ -70,7 +70,18 @@ Public Class Sammelrechnungen
                 ' invoice counter.
                 cbc.insertCollectBill(New Rechnung(temp(Me.ListView_CollectBills.SelectedIndex).RID, products, True, NextNumberProvider.getNextNumber, ""))
                 If Me.CheckBox_Lager.IsChecked = True Then
-                    BucheLagerAb(Me.GlobalDbConnection, products)
+                    For Each product In products
+                        Dim pc As New ProductControl(Me.GlobalDbConnection)
+                        Dim p As Produkt = pc.getProduct(product.ID)
+                        If (p IsNot Nothing) Then
+                            ' Stock marked "∞" is never reduced, and products missing from the
+                            ' database are skipped.
+                            If p.Lager <> "∞" Then
+                                ' Amount is subtracted, so selling 3 units sends a change of -3.
+                                pc.updateProductStock(product.ID, -product.Amount)
+                            End If
+                        End If
+                    Next
                 End If
                 ' The product database view is refreshed only when it is open.
                 If pdbs IsNot Nothing Then
