@@ -123,7 +123,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Zeigt die Liste der offenen Rechnungen; der Ziffernblock ist aus, bis eine gewählt ist.
     ''' </summary>
-    Public Sub ZeigeRechnungsAuswahl()
+    Private Sub ZeigeRechnungsAuswahl()
         ziffernblock_mode = 2
         SetDisabledForRechnungsAuswahl(False)
         ListViewRechnungen.ItemsSource = bc.getBills("")
@@ -174,7 +174,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Baut die Tischübersicht neu auf; ein Tisch öffnet die Rechnung seines Namens.
     ''' </summary>
-    Public Sub AktualisiereTischuebersicht()
+    Private Sub AktualisiereTischuebersicht()
         TischuebersichtGrid.Children.Clear()
         For Each t As TischuebersichtItem In New TableviewControl(GlobalDbConnection).getTables
             Dim b As New TUButton(t.TID)
@@ -249,7 +249,7 @@ Partial Public Class MainWindow
     ''' </summary>
     ''' <param name="Kundenrabatt">True gibt einem zugeordneten Kunden einmal den automatischen
     ''' Kundenrabatt (AutoRab, AutoRabProzent) als eigene Position.</param>
-    Public Sub Bezahlen(ByVal Kundenrabatt As Boolean)
+    Private Sub Bezahlen(ByVal Kundenrabatt As Boolean)
         If currentRechnung Is Nothing OrElse currentRechnung.Products.Count = 0 Then
             MessageBox.Show("Die Rechnung enthält keine Produkte.", "Bezahlen nicht möglich", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
@@ -314,7 +314,7 @@ Partial Public Class MainWindow
     ''' folgen den Einstellungen. Danach bekommt die Rechnung eine neue Nummer und wird, wenn
     ''' ClearAfterPay gesetzt ist, geleert.
     ''' </summary>
-    Public Sub BezahlenFertig()
+    Private Sub BezahlenFertig()
         ArchiviereRechnung(GlobalDbConnection, currentRechnung, Eingeloggter_Benutzer.BenutzerName, payed_method)
         For Each p As Produkt In currentRechnung.Products
             AddToStatistics(p, p.Amount, Eingeloggter_Benutzer.BenutzerName, payed_method)
