@@ -49,6 +49,19 @@ Partial Public Class Einstellungen
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The transparent rectangle over the window's lower edge moves the window, which has no frame.
+    ''' </summary>
+    Private Sub ManipulationBoundaryFeedback_MouseDown(sender As Object, e As MouseButtonEventArgs)
+        If e.ChangedButton = MouseButton.Left Then DragMove()
+    End Sub
+
+    ''' <summary>
+    ''' The rates are read from the four boxes when the settings are saved; typing needs nothing more.
+    ''' </summary>
+    Private Sub Txt_MwSt_A_TextChanged(sender As Object, e As TextChangedEventArgs)
+    End Sub
+
 #End Region
 
     Public Sub New(ByVal DbConnection As OdbcConnection)

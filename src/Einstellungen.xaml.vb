@@ -33,6 +33,19 @@ Partial Public Class Einstellungen
     ''' </summary>
     Private Declare Sub DwmExtendFrameIntoClientArea Lib "dwmapi.dll" (ByVal hWnd As System.IntPtr, _
                                                                        ByRef pMarInset As Margins)
+
+    Private Structure Margins
+        Public Left As Integer
+        Public Right As Integer
+        Public Top As Integer
+        Public Bottom As Integer
+        Public Sub New(ByVal t As Thickness)
+            Left = CInt(t.Left)
+            Right = CInt(t.Right)
+            Top = CInt(t.Top)
+            Bottom = CInt(t.Bottom)
+        End Sub
+    End Structure
 #End Region
 
     ''' <summary>
