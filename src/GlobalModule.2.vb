@@ -5,7 +5,47 @@ Imports System.Data.Odbc
 ''' state of the session that every window shares.
 ''' </summary>
 Partial Public Module GlobalModule
-    Public MainInstance As MainWindow
+    ' MainInstance, km, pdbs and vdbs are named as GlobalModule.X by their callers, beside the
+    ' module's WPF-free members. Their fields are kept as Object, so that the module still loads
+    ' where WPF doesn't exist (the tests under Mono) and only these four properties need it.
+    Private _MainInstance, _km, _pdbs, _vdbs As Object
+
+    Public Property MainInstance As MainWindow
+        Get
+            Return _MainInstance
+        End Get
+        Set(value As MainWindow)
+            _MainInstance = value
+        End Set
+    End Property
+
+    Public Property km As Kundenmonitor
+        Get
+            Return _km
+        End Get
+        Set(value As Kundenmonitor)
+            _km = value
+        End Set
+    End Property
+
+    Public Property pdbs As Database_Product
+        Get
+            Return _pdbs
+        End Get
+        Set(value As Database_Product)
+            _pdbs = value
+        End Set
+    End Property
+
+    Public Property vdbs As Database_Voucher
+        Get
+            Return _vdbs
+        End Get
+        Set(value As Database_Voucher)
+            _vdbs = value
+        End Set
+    End Property
+
     Public Eingeloggter_Benutzer As Benutzer
     Public LoggedInWithKeyPass As Boolean
     Public updController As New updateSystemDotNet.updateController
@@ -17,21 +57,6 @@ Partial Public Module GlobalModule
     Public KundeWaehlenResult As Kunde
     ''' <summary>The pending lines of all bills that the bill overview (ru) shows.</summary>
     Public RechnungsuebersichtItems As New List(Of RechnungsuebersichtItem)
-
-    Public km As Kundenmonitor
-    Public kb As Kundenbestellung
-    Public ru As Rechnungsuebersicht
-    Public sett As Einstellungen
-    Public cal As CalendarWindow
-    Public stat As Statistik
-    Public gu As Geldumrechner
-    Public gz As Geldzaehler
-    Public CurrentChatWindow As NetworkChat
-    Public CurrentNetworkCustomerInfo As SpecialMessages
-    Public pdbs As Database_Product
-    Public cdbs As Database_Customer
-    Public tdbs As Database_Ticket
-    Public vdbs As Database_Voucher
 
     ''' <summary>
     ''' Fragt über LogIn_Admin nach einem Chefkonto.
@@ -184,3 +209,20 @@ Public NotInheritable Class TurnMonitorOff
         PostMessage(New IntPtr(HWND_BROADCAST), WM_SYSCOMMAND, New IntPtr(SC_MONITORPOWER), New IntPtr(2))
     End Sub
 End Class
+
+''' <summary>
+''' The windows that exist once, beside MainInstance, km, pdbs and vdbs of GlobalModule.
+''' </summary>
+Public Module FensterModule
+    Public kb As Kundenbestellung
+    Public ru As Rechnungsuebersicht
+    Public sett As Einstellungen
+    Public cal As CalendarWindow
+    Public stat As Statistik
+    Public gu As Geldumrechner
+    Public gz As Geldzaehler
+    Public CurrentChatWindow As NetworkChat
+    Public CurrentNetworkCustomerInfo As SpecialMessages
+    Public cdbs As Database_Customer
+    Public tdbs As Database_Ticket
+End Module
