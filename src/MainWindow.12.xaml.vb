@@ -314,7 +314,7 @@ Partial Public Class MainWindow
     ''' folgen den Einstellungen. Danach bekommt die Rechnung eine neue Nummer und wird, wenn
     ''' ClearAfterPay gesetzt ist, geleert.
     ''' </summary>
-    Private Sub BezahlenFertig()
+    Private Sub BezahlenFertig() Handles buttonRFertig.Click
         ArchiviereRechnung(GlobalDbConnection, currentRechnung, Eingeloggter_Benutzer.BenutzerName, payed_method)
         For Each p As Produkt In currentRechnung.Products
             AddToStatistics(p, p.Amount, Eingeloggter_Benutzer.BenutzerName, payed_method)
@@ -327,8 +327,7 @@ Partial Public Class MainWindow
             Next
         End If
         If My.Settings.AutoBon Then
-            Dim bon As New PrintBill(currentRechnung, currentCustomer, ZuZahlen, additionalText, PrintBill.BillType.Rechnung, payed_method, Date.Now, PrintBill.ForcePrintType.UseDefaults)
-            bon.PrintBon()
+            BezahlBeleg(PrintBill.BillType.Rechnung).PrintBon()
         End If
         If payed_method = Bezahlmethode.Bar Then
             KassenladeAuswerfen()
@@ -347,10 +346,11 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Verlässt den Bezahlvorgang ohne zu buchen.
+    ''' Verlässt den Bezahlvorgang ohne zu buchen. Der Kunde des Lieferscheines gilt nur für diesen.
     ''' </summary>
-    Public Sub BezahlenAbbruch()
+    Public Sub BezahlenAbbruch() Handles buttonRAbbruch.Click
         ziffernblock_mode = 1
+        currentLieferscheinCustomer = Nothing
         SetDisabledForBezahlvorgang(True)
         BezahlenContextGroup.Visibility = Visibility.Collapsed
         TabItem_Rechnung_Left.IsSelected = True

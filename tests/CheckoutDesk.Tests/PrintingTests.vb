@@ -151,7 +151,7 @@ Public Class PrintingTests
     ''' Mono's Encoding.Default (UTF-8) puts a byte order mark first, which Windows' ANSI code page
     ''' does not, and that mark is left off here.
     ''' </summary>
-    Private Shared Function Gesendet(ByVal senden As Action(Of String)) As String
+    Friend Shared Function Gesendet(ByVal senden As Action(Of String)) As String
         Const O_RDWR As Integer = 2, O_NOCTTY As Integer = &H100, O_NONBLOCK As Integer = &H800
         Dim master As Integer = posix_openpt(O_RDWR Or O_NOCTTY Or O_NONBLOCK)
         Assert.True(master >= 0 AndAlso grantpt(master) = 0 AndAlso unlockpt(master) = 0)
