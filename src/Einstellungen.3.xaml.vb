@@ -247,6 +247,16 @@ Partial Public Class Einstellungen
         My.Settings.KeyPass = CheckBox_KeyPass.IsChecked
         My.Settings.KeyPassLogOut = CheckBox_KeyPassLogOut.IsChecked
 
+        'AutoStart über die Registry, wie LoadSettings ihn liest
+        Dim rk As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
+        If CheckBox_Autostart.IsChecked Then
+            rk.SetValue(My.Application.Info.ProductName, """" & System.Windows.Forms.Application.ExecutablePath & """")
+        Else
+            rk.DeleteValue(My.Application.Info.ProductName, False)
+        End If
+        ' HKEY_CLASSES_ROOT braucht Administratorrechte; ohne sie ist das Feld gesperrt und bleibt, wie es ist.
+        If CheckBox_Filetypes.IsChecked <> IsFileRegisted(".cdp") Then RegisterFiletypes(CheckBox_Filetypes.IsChecked)
+
         ' The My.Settings values assigned above are only written to storage by this call.
         My.Settings.Save()
     End Sub

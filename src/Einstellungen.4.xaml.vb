@@ -315,6 +315,20 @@ Partial Public Class Einstellungen
     End Sub
 
     ''' <summary>
+    ''' Übernehmen speichert die Einstellungen und lässt das Fenster offen.
+    ''' </summary>
+    Private Sub button_Set_Click(sender As Object, e As RoutedEventArgs) Handles button_Set.Click, MenuItem_Save.Click
+        SaveSettings()
+    End Sub
+
+    ''' <summary>
+    ''' Abbrechen schließt das Fenster ohne zu speichern; das nächste Öffnen lädt die Einstellungen neu.
+    ''' </summary>
+    Private Sub button_Abort_Click(sender As Object, e As RoutedEventArgs) Handles button_Abort.Click, MenuItem_Beenden.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
     ''' This returns True when any user has the rank "Chef". The comparison is exact and
     ''' case-sensitive.
     ''' </summary>
@@ -401,7 +415,7 @@ Partial Public Class Einstellungen
     ''' The update search time is saved right away, before any dialog runs, so it is recorded even
     ''' if the user cancels the check.
     ''' </summary>
-    Private Sub buttonBeta_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub buttonBeta_Click(sender As Object, e As RoutedEventArgs) Handles buttonBeta.Click
         'Beta
         My.Settings.LastUpdateSearch = DateTime.Now
         My.Settings.Save()
@@ -435,14 +449,12 @@ Partial Public Class Einstellungen
     ''' Zeigt den Barcode des markierten Benutzers; inhalt macht aus dem Benutzer den Text des Barcodes.
     ''' </summary>
     Private Sub BenutzerBarcode(ByVal inhalt As Func(Of Benutzer, String))
-        If ListView_Benutzer.SelectedItems.Count = 1 Then
-            Dim bcde As New Barcode_erstellen
-            bcde.Show()
-            bcde.txtstring.Text = inhalt(DirectCast(ListView_Benutzer.SelectedItem, Benutzer))
-            bcde.Button2.PerformClick()
-        Else
-            MessageBox.Show("Bitte markieren Sie genau 1 Benutzer, um einen Barcode zu erstellen.", "Ungültige Auswahl", MessageBoxButton.OK, MessageBoxImage.Exclamation)
-        End If
+        Dim b As Benutzer = MarkierterBenutzer()
+        If b Is Nothing Then Exit Sub
+        Dim bcde As New Barcode_erstellen
+        bcde.Show()
+        bcde.txtstring.Text = inhalt(b)
+        bcde.Button2.PerformClick()
     End Sub
 
     Private Sub BarcodeErstellenHinweis_Click(sender As Object, e As RoutedEventArgs) Handles BarcodeErstellenHinweis.Click
@@ -461,25 +473,34 @@ Partial Public Class Einstellungen
     ''' Wählt das Programm, das die Kassenlade im Modus 3 öffnet.
     ''' </summary>
     Private Sub buttonKassenladeProgramm_Click(sender As Object, e As RoutedEventArgs) Handles buttonKassenladeProgramm.Click
-        Dim ofd As New OpenFileDialog
-        ofd.Filter = "Programme (*.exe)|*.exe|Alle Dateien (*.*)|*.*"
-        ofd.FileName = My.Settings.KassenladeProgramm
-        If ofd.ShowDialog() = True Then My.Settings.KassenladeProgramm = ofd.FileName
+        My.Settings.KassenladeProgramm = WaehleDatei("Programme (*.exe)|*.exe|Alle Dateien (*.*)|*.*", My.Settings.KassenladeProgramm)
     End Sub
 
     ''' <summary>
     ''' Wählt das Logo, das Belege oben drucken (Bon_Logo_Active, Voucher_LogoActive).
     ''' </summary>
     Private Sub buttonLogo_Click(sender As Object, e As RoutedEventArgs) Handles buttonLogo.Click
-        Dim ofd As New OpenFileDialog
-        ofd.Filter = "Bilder (*.png;*.jpg;*.bmp;*.gif)|*.png;*.jpg;*.bmp;*.gif"
-        If ofd.ShowDialog() = True Then My.Settings.Bon_Logo = ofd.FileName
+        My.Settings.Bon_Logo = WaehleDatei(Bilder, My.Settings.Bon_Logo)
     End Sub
+
+    Private Const Bilder As String = "Bilder (*.png;*.jpg;*.bmp;*.gif)|*.png;*.jpg;*.bmp;*.gif"
+
+    ''' <summary>
+    ''' Lässt eine Datei wählen, die bisher gewählte vorgegeben.
+    ''' </summary>
+    ''' <returns>Den Pfad der gewählten Datei, oder bisher, wenn der Benutzer abbricht.</returns>
+    Private Shared Function WaehleDatei(ByVal filter As String, ByVal bisher As String) As String
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = filter
+        ofd.FileName = bisher
+        Return If(ofd.ShowDialog() = True, ofd.FileName, bisher)
+    End Function
 
     ''' <summary>
     ''' Wählt die Schrift der Belege; SaveSettings speichert sie in Bon_FontFamily und Bon_FontSize.
+    ''' Bon, Küchenbon und Gutschein drucken in derselben Schrift.
     ''' </summary>
-    Private Sub buttonSchriftart_Click(sender As Object, e As RoutedEventArgs) Handles buttonSchriftart.Click
+    Private Sub buttonSchriftart_Click(sender As Object, e As RoutedEventArgs) Handles buttonSchriftart.Click, buttonSchriftart_Kitchen.Click, buttonSchriftart_Voucher.Click
         Dim fd As New System.Windows.Forms.FontDialog
         fd.Font = Printerfont
         If fd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then Printerfont = fd.Font

@@ -157,6 +157,27 @@ Partial Public Module GlobalModule
         End Using
     End Function
 
+    ''' <summary>
+    ''' Verknüpft die Dateitypen, die CheckoutDesk beim Start öffnet (Produkte, Kunden, Tickets und
+    ''' Gutscheine), mit diesem Programm, oder löst die Verknüpfung wieder. Das schreibt in
+    ''' HKEY_CLASSES_ROOT und braucht Administratorrechte.
+    ''' </summary>
+    Public Sub RegisterFiletypes(ByVal Register As Boolean)
+        Dim root As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot
+        For Each ext As String In {".cdp", ".cdp2", ".cdc", ".cdc2", ".cdt", ".cdv"}
+            If Register Then
+                root.CreateSubKey(ext).SetValue("", "CheckoutDesk.Datenbank")
+            Else
+                root.DeleteSubKeyTree(ext, False)
+            End If
+        Next
+        If Register Then
+            root.CreateSubKey("CheckoutDesk.Datenbank\shell\open\command").SetValue("", """" & Forms.Application.ExecutablePath & """ ""%1""")
+        Else
+            root.DeleteSubKeyTree("CheckoutDesk.Datenbank", False)
+        End If
+    End Sub
+
     ''' <returns>True, wenn das Programm mit Administratorrechten läuft.</returns>
     Public Function IsAdmin() As Boolean
         Dim principal As New System.Security.Principal.WindowsPrincipal(System.Security.Principal.WindowsIdentity.GetCurrent())

@@ -8,7 +8,7 @@ Partial Public Class MainWindow
     ''' BeginInit/EndInit batch the change. RemoveAt(0) expects the current theme to be the first
     ''' merged dictionary. That holds only while it is the only one, because Add appends at the end.
     ''' </summary>
-    Private Shared Sub BlackRibbon()
+    Friend Shared Sub BlackRibbon()
         System.Windows.Application.Current.Resources.BeginInit()
         Dim themeDictionary As ResourceDictionary = New ResourceDictionary()
         themeDictionary.Source = New Uri("pack://application:,,,/Fluent;component/Themes/Office2010/Black.xaml")
@@ -20,7 +20,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Same swap and index-0 rule as BlackRibbon.
     ''' </summary>
-    Private Shared Sub ApplySilverTheme()
+    Friend Shared Sub ApplySilverTheme()
         System.Windows.Application.Current.Resources.BeginInit()
         Dim themeDictionary As ResourceDictionary = New ResourceDictionary()
         themeDictionary.Source = New Uri("pack://application:,,,/Fluent;component/Themes/Office2010/Silver.xaml")
@@ -32,7 +32,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Same swap and index-0 rule as BlackRibbon.
     ''' </summary>
-    Private Shared Sub BlueRibbon()
+    Friend Shared Sub BlueRibbon()
         System.Windows.Application.Current.Resources.BeginInit()
         Dim themeDictionary As ResourceDictionary = New ResourceDictionary()
         themeDictionary.Source = New Uri("pack://application:,,,/Fluent;component/Themes/Office2010/Blue.xaml")

@@ -7,7 +7,7 @@ Partial Public Class MainWindow
 #Region "Laden"
     ''' <summary>
     ''' Stellt den Kundenmonitor so ein, wie ihn die Einstellungen verlangen: seine Sperre, die
-    ''' ExitProgram gespeichert hat, und seine Hintergrundfarbe.
+    ''' ExitProgram gespeichert hat, und seinen Hintergrund: die Farbe, oder, wenn gesetzt, das Bild.
     ''' </summary>
     Private Sub LoadSettings()
         If My.Settings.Km_Locked Then
@@ -15,6 +15,9 @@ Partial Public Class MainWindow
         End If
         If My.Settings.Km_Color_Active Then
             km.Grid_Main.Background = New SolidColorBrush(Color.FromArgb(My.Settings.KM_Color_A, My.Settings.KM_Color_R, My.Settings.KM_Color_G, My.Settings.KM_Color_B))
+        End If
+        If My.Settings.Km_Graphic_Active AndAlso IO.File.Exists(My.Settings.Km_Image) Then
+            km.Grid_Main.Background = New ImageBrush(New Imaging.BitmapImage(New Uri(My.Settings.Km_Image)))
         End If
     End Sub
 

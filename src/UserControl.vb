@@ -30,6 +30,12 @@ Public Class UserControl
         store.Insert(b)
     End Sub
 
+    ''' <summary>Replaces the user of this name with b, whose name may be a new one.</summary>
+    ''' <returns>False if there is no user of this name.</returns>
+    Public Function updateUser(name As String, b As Benutzer) As Boolean
+        Return store.Update(name, b)
+    End Function
+
     ''' <returns>False if there is no user of this name.</returns>
     Public Function dropUser(name As String) As Boolean
         Return store.Drop(name)
