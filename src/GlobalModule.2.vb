@@ -87,6 +87,21 @@ Partial Public Module GlobalModule
     End Function
 
     ''' <summary>
+    ''' "Neu verbinden": öffnet die Datenbankverbindung wieder, mit der Sanduhr am Fenster w; ein
+    ''' Fehler wird gemeldet.
+    ''' </summary>
+    Public Sub NeuVerbinden(ByVal w As Window, ByVal DbConnection As OdbcConnection)
+        Dim defaultcursor As Input.Cursor = w.Cursor
+        w.Cursor = Input.Cursors.Wait
+        Try
+            DbConnection.Open()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Fehler beim Aufbau der Datenbankverbindung.", MessageBoxButton.OK, MessageBoxImage.Error)
+        End Try
+        w.Cursor = defaultcursor
+    End Sub
+
+    ''' <summary>
     ''' Zeigt einen Hinweis über dem Symbol im Infobereich.
     ''' </summary>
     Public Sub ShowBalloon(ByVal Title As String, ByVal Text As String, ByVal Icon As Forms.ToolTipIcon)

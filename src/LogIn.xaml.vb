@@ -214,15 +214,7 @@ Public Class LogIn
         DbConnStateChanged(e.CurrentState)
     End Sub
 
-    Private defaultcursor As Cursor
     Private Sub Button_ReconnectDb_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_ReconnectDb.Click
-        defaultcursor = Me.Cursor
-        Me.Cursor = Cursors.Wait
-        Try
-            GlobalDbConnection.Open()
-        Catch ex As Exception
-            MessageBox.Show(ex.Message, "Fehler beim Aufbau der Datenbankverbindung.", MessageBoxButton.OK, MessageBoxImage.Error)
-        End Try
-        Me.Cursor = defaultcursor
+        NeuVerbinden(Me, GlobalDbConnection)
     End Sub
 End Class

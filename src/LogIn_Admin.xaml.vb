@@ -186,16 +186,7 @@ Public Class LogIn_Admin
         DbConnStateChanged(e.CurrentState)
     End Sub
 
-    Private defaultcursor As Input.Cursor
-
     Private Sub Button_ReconnectDb_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Button_ReconnectDb.Click
-        defaultcursor = Cursor
-        Cursor = Input.Cursors.Wait
-        Try
-            GlobalDbConnection.Open()
-        Catch ex As Exception
-            MessageBox.Show(ex.Message, "Fehler beim Aufbau der Datenbankverbindung.", MessageBoxButton.OK, MessageBoxImage.Error)
-        End Try
-        Cursor = defaultcursor
+        NeuVerbinden(Me, GlobalDbConnection)
     End Sub
 End Class
