@@ -180,6 +180,7 @@ Partial Public Class MainWindow
             Dim b As New TUButton(t.TID)
             Platziere(b, t.X, t.Y, t.Width, t.Height)
             AddHandler b.MainBtnClick, AddressOf Tisch_Click
+            Verschiebbar(b)
             TischuebersichtGrid.Children.Add(b)
         Next
     End Sub
@@ -196,6 +197,7 @@ Partial Public Class MainWindow
             Dim b As SGButton = If(p Is Nothing, New SGButton(s.PID, s.PID, "", ""), New SGButton(p.ID, p.Name, p.Bild, entmayonisiere(p.Preis) & " " & My.Settings.Waehrung))
             Platziere(b, s.X, s.Y, s.Width, s.Height)
             AddHandler b.MainBtnClick, AddressOf Schnellzugriff_Click
+            Verschiebbar(b)
             SchnellzugriffGrid.Children.Add(b)
         Next
     End Sub
@@ -209,16 +211,24 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub Tisch_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        If tischuebersicht_mode <> 0 Then
+            TischBearbeiten(sender)
+            Exit Sub
+        End If
         Dim tisch As String = CType(sender, TUButton)._Name
         Dim r As Rechnung = bc.getBill(tisch)
         If r Is Nothing Then
             r = New Rechnung(tisch, New List(Of Produkt), True, GetNextRechnungsNummer(), "")
         End If
         RechnungWechseln(r)
-        TabItem_Main.IsSelected = True
+        TischuebersichtBeenden()
     End Sub
 
     Private Sub Schnellzugriff_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        If schnellzugriff_mode <> 0 Then
+            SchnellzugriffBearbeiten(sender)
+            Exit Sub
+        End If
         Einkaufen(CType(sender, SGButton)._ID)
     End Sub
 #End Region

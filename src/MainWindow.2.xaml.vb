@@ -178,6 +178,7 @@ Partial Public Class MainWindow
 
     Private Sub RechnungsnummerButtonRefresh_Click(sender As Object, e As RoutedEventArgs) Handles RechnungsnummerButtonRefresh.Click
         currentRechnung.RNr = GetNextRechnungsNummer()
+        bc.updateBill(currentRechnung.RID, currentRechnung)
     End Sub
 
     Private Sub currentRechnung_RechnungsnummerChanged() Handles currentRechnung.RechnungsnummerChanged

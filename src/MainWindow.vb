@@ -618,6 +618,7 @@ Partial Public Class MainWindow
 
         AktualisiereRechnungsuebersicht()
         ListViewRechnung.Items.Refresh()
+        bc.updateBill(currentRechnung.RID, currentRechnung)
 
     End Sub
     Private Sub buttonMarkAusstehend_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles buttonMarkAusstehend.Click, buttonMarkAusstehend2.Click

@@ -1,0 +1,45 @@
+Imports System.Globalization
+Imports System.Threading
+Imports CheckoutDesk.My
+
+''' <summary>What the bill, table and extras handlers of the main window reach below it.</summary>
+Public Class BillsTests
+    Implements IDisposable
+
+    Private ReadOnly kultur As CultureInfo = Thread.CurrentThread.CurrentCulture
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Thread.CurrentThread.CurrentCulture = kultur
+        MySettings.Default.Reload()
+    End Sub
+
+    <Fact>
+    Public Sub Teilbon_ShowsThePartsSumAndNoPayment()
+        MySettings.Default.Bon_PrintBarcode = False
+        Dim teil As New List(Of Produkt) From {New Produkt("1", "Kaffee", 2.5, "", "10", "A", "", False, 1) With {.Amount = 2, .OverAllPrice = 5}}
+        ' As TeilbonDrucken builds it: the bill's name and number, the part's sum, not yet paid.
+        Dim p As New PrintBill(New Rechnung("Tisch 1", teil, False, "RE-7"), Nothing, teil.Sum(Function(x) x.OverAllPrice), "",
+                               PrintBill.BillType.Rechnung, 3, #3/5/2024 2:30:00 PM#, PrintBill.ForcePrintType.UseDefaults)
+        Dim zeilen = p.Zeilen("Anna").Select(Function(z) z.Text).ToList()
+        Assert.Contains("Rechnungsnummer: RE-7", zeilen)
+        Assert.Equal({"Kaffee" & Space(28) & "5,00 €", "  2 x 2,50 €", StrDup(40, "-"), "Summe" & Space(29) & "5,00 €", StrDup(40, "=")},
+                     zeilen.Skip(zeilen.IndexOf("Kaffee" & Space(28) & "5,00 €")).Take(5))
+        Assert.DoesNotContain(zeilen, Function(z) z.StartsWith("Bezahlt"))
+    End Sub
+
+    <Fact>
+    Public Sub Games_BallBreakerAndMrWormOpen()
+        Using g As New Game_BallBreaker
+            g.Show()
+            Assert.Contains("Ver.", g.Text)
+        End Using
+        Using g As New Game_MrWormLite
+            g.Show()
+            Assert.StartsWith("MrWormLite", g.Text)
+        End Using
+    End Sub
+End Class
