@@ -363,16 +363,6 @@ Partial Public Class MainWindow
     Private Sub buttonRUHide_Click(sender As Object, e As RoutedEventArgs) Handles buttonRUHide.Click
         ru.Hide()
     End Sub
-
-    ''' <summary>
-    ''' Öffnet die Einstellungen auf der Seite Anzeige, im Register Kundenmonitor (1),
-    ''' Kundenbestellung (2) oder Rechnungsübersicht (3).
-    ''' </summary>
-    Private Sub buttonAnzeigeSett_Click(sender As Object, e As RoutedEventArgs) Handles buttonKMSett.Click, buttonKBSett.Click, buttonRUSett.Click
-        buttonEinstellungenAllgemein_Click(Nothing, Nothing)
-        sett.TabItem_Anzeige.IsSelected = True
-        sett.TabControl_Anzeige.SelectedIndex = 1 + Array.IndexOf(New Object() {buttonKMSett, buttonKBSett, buttonRUSett}, sender)
-    End Sub
 #End Region
 
 #Region "Netzwerk"
