@@ -24,7 +24,7 @@ Partial Public Class MainWindow
     ''' EventArgs is rejected for the Handles clause.
     ''' </summary>
     Private Sub ThumbBtn_CashDrawer_Click(sender As Object, e As EventArgs) Handles ThumbBtn_CashDrawer.Click
-
+        OpenCashDrawer()
     End Sub
 #End Region
 

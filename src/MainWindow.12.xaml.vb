@@ -44,6 +44,22 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
+    ''' "Registrierung zurücksetzen": löscht die Registrierungsdaten, wie es das Zurücksetzen auf den
+    ''' Werkszustand tut; danach lässt sich das Produkt neu registrieren.
+    ''' </summary>
+    Private Sub buttonResetRegistration_Click(sender As Object, e As RoutedEventArgs) Handles buttonResetRegistration.Click
+        Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CheckoutDesk")
+        For Each wert As String In {"Registration", "Line1", "Line2"}
+            key.DeleteValue(wert, False)
+        Next
+        My.Settings.Registed = False
+        My.Settings.Send_Regist = False
+        My.Settings.Registed_SerialNo = ""
+        My.Settings.Save()
+        CheckRegistration()
+    End Sub
+
+    ''' <summary>
     ''' Windows vor Windows 7 (Version 6.1) bekommt den Hinweis auf ein veraltetes Betriebssystem.
     ''' </summary>
     Private Sub CheckOS()

@@ -600,7 +600,7 @@ Partial Public Class MainWindow
         KassenladeAuswerfen()
     End Sub
 
-    Private Sub buttonFeedback_Click(sender As Object, e As RoutedEventArgs) Handles buttonFeedback.Click
+    Private Sub buttonFeedback_Click(sender As Object, e As RoutedEventArgs) Handles buttonFeedback.Click, HypFeedback.Click
         Dim f As New Feedback
         f.Owner = Me
         f.Show()
