@@ -371,6 +371,21 @@ Partial Public Class MainWindow
         NeuVerbinden(Me, GlobalDbConnection)
     End Sub
 
+    Private WithEvents timer_reconnect As New Windows.Forms.Timer With {.Interval = 600000}
+
+    ''' <summary>
+    ''' "Alle 10 Minuten neu verbinden" (AutoRefresh_Db): die Verbindung wird geschlossen und wieder
+    ''' geöffnet. Gelingt das nicht, bleibt "Neu verbinden" im Menüband (DbConnStateChanged).
+    ''' </summary>
+    Private Sub timer_reconnect_Tick(sender As Object, e As EventArgs) Handles timer_reconnect.Tick
+        If Not My.Settings.AutoRefresh_Db Then Exit Sub
+        GlobalDbConnection.Close()
+        Try
+            GlobalDbConnection.Open()
+        Catch ex As Odbc.OdbcException
+        End Try
+    End Sub
+
     ''' <summary>Der Stand der offenen Rechnungen auf dem Server beim letzten Tick.</summary>
     Private RechnungenStand As String = ""
 

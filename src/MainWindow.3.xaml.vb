@@ -255,6 +255,7 @@ Partial Public Class MainWindow
             DbConnStateChanged(GlobalDbConnection.State)
             timer_refreshbills_from_server.Interval = 1000
             timer_refreshbills_from_server.Start()
+            timer_reconnect.Start()
         End If
         If My.Settings.AutoUpdate Then
             updController.checkForUpdatesAsync()

@@ -16,6 +16,13 @@ Public Class NetworkChat
         RefreshMessages()
     End Sub
 
+    Private Sub NetworkChat_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' "Chat" in the settings lets users other than the boss in without a password.
+        If Eingeloggter_Benutzer.BenutzerRang <> "Chef" And My.Settings.User_Chat = False Then
+            If Not GetAdminRights(Me, MainInstance.GlobalDbConnection, True) Then Close()
+        End If
+    End Sub
+
     Private Sub NetworkChat_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         window_closed = True
     End Sub

@@ -2,7 +2,7 @@ Imports System.Data.Odbc
 
 ''' <summary>
 ''' The calls from the order terminal to the staff (table spezialnachricht). The callers send only
-''' with an open connection.
+''' with an open connection; without one there are no calls to read.
 ''' </summary>
 Public Class SpecialMessagesControl
     Private conn As OdbcConnection
@@ -21,6 +21,7 @@ Public Class SpecialMessagesControl
     ''' count calls gets the new ones, and 0 gives all. Beschr names what is asked for.
     ''' </summary>
     Public Function getMessagesSince(count As Integer) As List(Of SpecialMessage)
+        If Not IsOpen(conn) Then Return New List(Of SpecialMessage)
         Return Query(conn, Nothing, "SELECT record_id, sender, typ FROM spezialnachricht ORDER BY record_id LIMIT ?, 18446744073709551615", count).ConvertAll(
             Function(r) New SpecialMessage(Convert.ToString(r(0)), Convert.ToString(r(1)), Convert.ToInt32(r(2)), If(Convert.ToInt32(r(2)) = 1, "Bezahlen", "Personal gerufen"), ""))
     End Function

@@ -27,6 +27,8 @@ Public Class NetworkTests
         sc.sendMessage("KASSE3", 2)
         Assert.Equal({"KASSE3 - Tisch 1|1|Bezahlen", "KASSE3|2|Personal gerufen"}, sc.getMessagesSince(0).Select(Function(m) m.Sender & "|" & m.Type & "|" & m.Beschr))
         Assert.Equal("KASSE3", sc.getMessagesSince(1).Single.Sender)
+        ' Without a database the help button of the order terminal still opens the empty list.
+        Assert.Empty(New SpecialMessagesControl(Nothing).getMessagesSince(0))
     End Sub
 
     <Fact>
