@@ -380,10 +380,9 @@ Public Class Kundenbestellung
 
     Private Sub TextBox_Search_KeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs) Handles TextBox_Search.KeyDown
         If e.Key = System.Windows.Input.Key.Return Then
-            ' This searches LoadAndSaveDatabases.ProductDatabase, not pc. Every product whose ID
-            ' equals the text exactly is added. If nothing matches, nothing is added and the box
-            ' is still cleared.
-            For Each p In LoadAndSaveDatabases.ProductDatabase
+            ' Every product whose ID equals the text exactly is added. If nothing matches, nothing
+            ' is added and the box is still cleared.
+            For Each p In pc.getProducts("")
                 If p.ID = TextBox_Search.Text Then
                     CurrentBestellung.Add(p)
                     ListView_Bestellung.Items.Refresh()

@@ -81,22 +81,18 @@ Public Class Rechnungsuebersicht
     End Function
 
     ''' <summary>
-    ''' This runs from the Erledigt checkbox. Ticking an item removes it on rebuild, because only
-    ''' items not yet done are listed.
+    ''' This runs from the Erledigt checkbox: the line is marked done on its bill, which is stored,
+    ''' and the main window rebuilds the list, where only items not yet done are listed.
     ''' </summary>
-    Private Sub AktualisiereSelf()
-        RechnungsuebersichtItems.Clear()
-
-        For Each rechnung As Rechnung In Rechnungen
-            For Each produkt As Produkt In rechnung.Products
-                If IsProductForbidden(produkt.ID) = False Then
-                    If produkt.Erledigt = False Then
-                        RechnungsuebersichtItems.Add(New RechnungsuebersichtItem(produkt.ID, produkt.Name, CStr(produkt.Preis), produkt.Beschr, produkt.Lager, produkt.MwSt, produkt.Bild, rechnung.RID, produkt.Amount.ToString))
-                    End If
-                End If
-            Next
-        Next
-        Aktualisiere()
+    Private Sub AktualisiereSelf(sender As Object, e As RoutedEventArgs)
+        Dim item As RechnungsuebersichtItem = CType(sender, FrameworkElement).DataContext
+        Dim bc As New BillControl(MainInstance.GlobalDbConnection)
+        ' The current bill is the main window's own object, so the mark is made there.
+        Dim r As Rechnung = MainInstance.currentRechnung
+        If r Is Nothing OrElse r.RID <> item.RID Then r = bc.getBill(item.RID)
+        GetUnerledigtProductOnBill(item.ID, r).Erledigt = True
+        bc.updateBill(r.RID, r)
+        MainInstance.AktualisiereRechnung()
     End Sub
 
     Public Sub Aktualisiere()
