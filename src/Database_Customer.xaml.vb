@@ -103,6 +103,16 @@ Public Class Database_Customer
     End Sub
 
     ''' <summary>
+    ''' "Zum Kunden springen" der Ticket- und Gutscheindatenbank: zeigt den Kunden id in der
+    ''' Kundendatenbank (cdbs), die dafür geöffnet wird, wenn sie es noch nicht ist.
+    ''' </summary>
+    Friend Shared Sub ZeigeKunde(DbConnection As Odbc.OdbcConnection, id As String)
+        If cdbs Is Nothing OrElse cdbs.window_closed Then cdbs = New Database_Customer(DbConnection)
+        cdbs.Show()
+        cdbs.ListViewCustomerDatabase.ScrollIntoView(cdbs.db.Find(Function(k) k.ID = id))
+    End Sub
+
+    ''' <summary>
     ''' Counts only the main tab; the search tab's count is set in Suche.
     ''' </summary>
     Public Sub AktualisiereAnzahl()
@@ -158,7 +168,7 @@ Public Class Database_Customer
     ''' db is replaced by a new list, so ItemsSource is reassigned. Anything still holding the old
     ''' list, such as PrintDB, keeps the old entries.
     ''' </summary>
-    Private Sub RefreshData()
+    Friend Sub RefreshData()
         db = cc.getCustomers("")
         ListViewCustomerDatabase.ItemsSource = db
         ListViewCustomerDatabase.Items.Refresh()

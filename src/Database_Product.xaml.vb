@@ -138,7 +138,7 @@ Public Class Database_Product
         txt_id.Focus()
     End Sub
 
-    Private Sub RefreshData()
+    Friend Sub RefreshData()
         db = pc.getProducts("")
         If separat = False Then
             db = pc.getProducts("")
@@ -514,10 +514,9 @@ Public Class Database_Product
             Dim oldProduct As Produkt = pc.getProduct(cb_id.Text)
             If Not oldProduct Is Nothing Then
                 pc.updateProduct(cb_id.Text, New Produkt(newid, oldProduct.Name, oldProduct.Preis, oldProduct.Beschr, oldProduct.Lager, oldProduct.MwSt, oldProduct.Bild, oldProduct.Erledigt, oldProduct.EKPreis))
+                RefreshData()
                 AktualisiereEditCombobox()
                 cb_id.Text = newid
-                Me.ListViewProductDatabase.ItemsSource = pc.getProducts("")
-                Me.ListViewProductDatabase.Items.Refresh()
                 Suche(TextBox_SearchKeyword.Text)
             End If
         Else

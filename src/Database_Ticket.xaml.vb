@@ -185,7 +185,7 @@ Public Class Database_Ticket
         txt_id.Focus()
     End Sub
 
-    Private Sub RefreshData()
+    Friend Sub RefreshData()
         db = tc.getTickets("")
         ListViewTicketDatabase.ItemsSource = db
         ListViewTicketDatabase.Items.Refresh()
@@ -338,8 +338,7 @@ Public Class Database_Ticket
             Dim c As New CustomerControl(GlobalDbConnection)
             Dim cus As Kunde = c.getCustomer(db(ListViewTicketDatabase.SelectedIndex).Kunde)
             If cus Is Nothing = False Then
-                cdbs.Show()
-                cdbs.ListViewCustomerDatabase.ScrollIntoView(cus)
+                Database_Customer.ZeigeKunde(GlobalDbConnection, cus.ID)
             Else
                 MessageBox.Show("Die angegebene Kunden-ID existiert nicht in der Kundendatenbank.", "Kunde existiert nicht", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If
@@ -418,8 +417,7 @@ Public Class Database_Ticket
             Dim c As New CustomerControl(GlobalDbConnection)
             Dim cus As Kunde = c.getCustomer(SearchResult(ListViewTicketDatabaseSearch.SelectedIndex).Kunde)
             If cus Is Nothing = False Then
-                cdbs.Show()
-                cdbs.ListViewCustomerDatabase.ScrollIntoView(cus)
+                Database_Customer.ZeigeKunde(GlobalDbConnection, cus.ID)
             Else
                 MessageBox.Show("Die angegebene Kunden-ID existiert nicht in der Kundendatenbank.", "Kunde existiert nicht", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If

@@ -182,7 +182,7 @@ Partial Public Class Database_Voucher
         txt_id.Focus()
     End Sub
 
-    Private Sub RefreshData()
+    Friend Sub RefreshData()
         db = vc.getVouchers("") 'GlobalDbConnection defined in Private Class Database_Voucher
         ListViewVoucherDatabase.ItemsSource = db
         ListViewVoucherDatabase.Items.Refresh()
@@ -402,8 +402,7 @@ Partial Public Class Database_Voucher
     Private Sub SpringeFuerKunde_Click(sender As Object, e As RoutedEventArgs) Handles SpringeFuerKunde.Click
         If ListViewVoucherDatabase.SelectedItems.Count = 1 Then
             If cc.getCustomer(db(ListViewVoucherDatabase.SelectedIndex).fuerKunde) IsNot Nothing Then
-                cdbs.Show()
-                cdbs.ListViewCustomerDatabase.ScrollIntoView(cc.getCustomer(db(ListViewVoucherDatabase.SelectedIndex).fuerKunde))
+                Database_Customer.ZeigeKunde(GlobalDbConnection, db(ListViewVoucherDatabase.SelectedIndex).fuerKunde)
             Else
                 MessageBox.Show("Die angegebene Kunden-ID existiert nicht in der Kundendatenbank.", "Kunde existiert nicht", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If
@@ -414,8 +413,7 @@ Partial Public Class Database_Voucher
     Private Sub SpringeVonKunde_Click(sender As Object, e As RoutedEventArgs) Handles SpringeVonKunde.Click
         If ListViewVoucherDatabase.SelectedItems.Count = 1 Then
             If cc.getCustomer(db(ListViewVoucherDatabase.SelectedIndex).vonKunde) IsNot Nothing Then
-                cdbs.Show()
-                cdbs.ListViewCustomerDatabase.ScrollIntoView(cc.getCustomer(db(ListViewVoucherDatabase.SelectedIndex).vonKunde))
+                Database_Customer.ZeigeKunde(GlobalDbConnection, db(ListViewVoucherDatabase.SelectedIndex).vonKunde)
             Else
                 MessageBox.Show("Die angegebene Kunden-ID existiert nicht in der Kundendatenbank.", "Kunde existiert nicht", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If
@@ -427,8 +425,7 @@ Partial Public Class Database_Voucher
     Private Sub SpringeFuerKunde2_Click(sender As Object, e As RoutedEventArgs) Handles SpringeFuerKunde2.Click
         If ListViewVoucherDatabaseSearch.SelectedItems.Count = 1 Then
             If cc.getCustomer(SearchResult(ListViewVoucherDatabaseSearch.SelectedIndex).fuerKunde) IsNot Nothing Then
-                cdbs.Show()
-                cdbs.ListViewCustomerDatabase.ScrollIntoView(cc.getCustomer(SearchResult(ListViewVoucherDatabaseSearch.SelectedIndex).fuerKunde))
+                Database_Customer.ZeigeKunde(GlobalDbConnection, SearchResult(ListViewVoucherDatabaseSearch.SelectedIndex).fuerKunde)
             Else
                 MessageBox.Show("Die angegebene Kunden-ID existiert nicht in der Kundendatenbank.", "Kunde existiert nicht", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If
@@ -439,8 +436,7 @@ Partial Public Class Database_Voucher
     Private Sub SpringeVonKunde2_Click(sender As Object, e As RoutedEventArgs) Handles SpringeVonKunde2.Click
         If ListViewVoucherDatabaseSearch.SelectedItems.Count = 1 Then
             If cc.getCustomer(SearchResult(ListViewVoucherDatabaseSearch.SelectedIndex).vonKunde) IsNot Nothing Then
-                cdbs.Show()
-                cdbs.ListViewCustomerDatabase.ScrollIntoView(cc.getCustomer(SearchResult(ListViewVoucherDatabaseSearch.SelectedIndex).vonKunde))
+                Database_Customer.ZeigeKunde(GlobalDbConnection, SearchResult(ListViewVoucherDatabaseSearch.SelectedIndex).vonKunde)
             Else
                 MessageBox.Show("Die angegebene Kunden-ID existiert nicht in der Kundendatenbank.", "Kunde existiert nicht", MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If

@@ -408,7 +408,7 @@ Partial Public Class MainWindow
             End If
             ' The product window only needs refreshing if it has been created at least once.
             If Not pdbs Is Nothing Then 'aktualisiere Listanzeigen
-                pdbs.ListViewProductDatabase.Items.Refresh()
+                pdbs.RefreshData()
                 pdbs.AktualisiereEditCombobox()
                 pdbs.AktualisiereAnzahl()
             End If
@@ -446,7 +446,7 @@ Partial Public Class MainWindow
                 End If
             End If
             If Not cdbs Is Nothing Then 'aktualisiere Listanzeigen
-                cdbs.ListViewCustomerDatabase.Items.Refresh()
+                cdbs.RefreshData()
                 cdbs.AktualisiereEditCombobox()
                 cdbs.AktualisiereAnzahl()
             End If
@@ -487,7 +487,7 @@ Partial Public Class MainWindow
             If Not tdbs Is Nothing Then 'aktualisiere Listanzeigen
                 tdbs.AktualisiereCustomerCombobox()
                 tdbs.AktualisiereAnzahl()
-                tdbs.ListViewTicketDatabase.Items.Refresh()
+                tdbs.RefreshData()
                 tdbs.AktualisiereEditCombobox()
             End If
         End If
@@ -524,7 +524,7 @@ Partial Public Class MainWindow
                 End If
             End If
             If Not vdbs Is Nothing Then 'aktualisiere Listanzeigen
-                vdbs.ListViewVoucherDatabase.Items.Refresh()
+                vdbs.RefreshData()
                 vdbs.AktualisiereEditCombobox()
                 vdbs.AktualisiereCustomerCombobox()
                 vdbs.AktualisiereAnzahl()

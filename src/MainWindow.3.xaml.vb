@@ -20,8 +20,8 @@ Partial Public Class MainWindow
         savediag.Filter = "Schnellzugriff-Tafel|*.cdfa2"
         If (savediag.ShowDialog = Forms.DialogResult.OK) Then
             Dim c As New ProductShortcutControl(GlobalDbConnection)
-            ' The export reads the shortcuts from the database, not from SchnellzugriffInfo, and
-            ' uses .cdfa2, unlike the .cdfa snapshot written on exit.
+            ' The export reads the shortcuts where ProductShortcutControl keeps them and uses
+            ' .cdfa2, unlike the .cdfa snapshot written on exit.
             SaveSchnellzugriff(savediag.FileName, c.getProductShortcuts())
         End If
     End Sub

@@ -1,14 +1,15 @@
 Imports System.Data.Odbc
 
 ''' <summary>
-''' The quick-access tiles, one for each product: the table schnellzugriff with an open connection,
-''' else LoadAndSaveDatabases.SchnellzugriffInfo.
+''' The quick-access tiles, one for each product: the table schnellzugriff with an open connection
+''' when My.Settings.Use_ProductShortcuts_From_DB is set, else LoadAndSaveDatabases.SchnellzugriffInfo,
+''' which the exit snapshot keeps.
 ''' </summary>
 Public Class ProductShortcutControl
     Private ReadOnly store As KeyedTable(Of SchnellzugriffItem)
 
     Public Sub New(DbConnection As OdbcConnection)
-        store = New KeyedTable(Of SchnellzugriffItem)(DbConnection, "schnellzugriff", "pid, height, width, x, y", SchnellzugriffInfo,
+        store = New KeyedTable(Of SchnellzugriffItem)(If(My.Settings.Use_ProductShortcuts_From_DB, DbConnection, Nothing), "schnellzugriff", "pid, height, width, x, y", SchnellzugriffInfo,
                                                       Function(s) s.PID,
                                                       Function(s) New Object() {s.PID, s.Height, s.Width, s.X, s.Y},
                                                       Function(r) New SchnellzugriffItem(Convert.ToString(r(0)), Convert.ToInt32(r(1)), Convert.ToInt32(r(2)), Convert.ToInt32(r(3)), Convert.ToInt32(r(4))))

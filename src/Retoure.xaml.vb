@@ -135,7 +135,9 @@ Partial Public Class Retoure
         Dim newRnr = (New InvoiceCounterControl(GlobalDbConnection)).getNextNumber
         Dim neu_rch As New Rechnung("Retoure", prds, True, newRnr, "")
         ' The negative receipt becomes the current bill; the return is complete only once it is
-        ' paid, as the balloon tells the user.
+        ' paid, as the balloon tells the user. It is stored first, in place of an earlier bill
+        ' "Retoure", which RechnungWechseln would otherwise keep.
+        Call New BillControl(GlobalDbConnection).insertBill(neu_rch)
         MainInstance.RechnungWechseln(neu_rch)
 
         Me.DialogResult = True
@@ -163,6 +165,7 @@ Partial Public Class Retoure
 
         Dim newRnr = (New InvoiceCounterControl(GlobalDbConnection)).getNextNumber
         Dim neu_rch As New Rechnung("Retoure", prds, True, newRnr, "")
+        Call New BillControl(GlobalDbConnection).insertBill(neu_rch)
         MainInstance.RechnungWechseln(neu_rch)
 
         'Gutschein

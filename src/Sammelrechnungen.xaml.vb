@@ -85,8 +85,7 @@ Public Class Sammelrechnungen
                 End If
                 ' The product database view is refreshed only when it is open.
                 If pdbs IsNot Nothing Then
-                    pdbs.AktualisiereBestandsMarkierung()
-                    pdbs.ListViewProductDatabase.Items.Refresh()
+                    pdbs.RefreshData()
                 End If
                 ' The payment is cancelled first; the current bill is then emptied and saved under
                 ' its own RID only when ClearAfterPay is set.
@@ -191,8 +190,11 @@ Public Class SammelrechnungenView
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click, ListView_CollectBills.MouseDoubleClick
         If Me.ListView_CollectBills.SelectedItems.Count = 1 Then
-            ' The invoice is loaded fresh from the database by RID, not taken from the list item.
-            MainInstance.RechnungWechseln(cbc.getCollectBill(temp(Me.ListView_CollectBills.SelectedIndex).RID))
+            ' The invoice is loaded fresh from the database by RID, not taken from the list item,
+            ' and stored as the open bill of that name, which RechnungWechseln would otherwise keep.
+            Dim r As Rechnung = cbc.getCollectBill(temp(Me.ListView_CollectBills.SelectedIndex).RID)
+            Call New BillControl(GlobalDbConnection).insertBill(r)
+            MainInstance.RechnungWechseln(r)
             Me.DialogResult = True
             Me.Close()
         End If

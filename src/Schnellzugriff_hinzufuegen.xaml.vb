@@ -24,6 +24,10 @@ Public Class Schnellzugriff_hinzufuegen
 
     End Sub
 
+    Private Sub buttonAktualisieren_Click(sender As Object, e As RoutedEventArgs) Handles buttonAktualisieren.Click
+        AktualisiereComboBox()
+    End Sub
+
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         AktualisiereComboBox()
         doesitmatter = True

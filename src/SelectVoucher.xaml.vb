@@ -167,9 +167,9 @@ Class SelectVoucher
         vc.updateVoucher(gutschein.VID, New Gutschein(gutschein.VID, Guthaben, gutschein.vonKunde, gutschein.fuerKunde, gutschein.ausgestellt, Date.Now.ToString, gutschein.infinitely))
         'update Bill
         RefreshBill(bc.getBill(MainInstance.currentRechnung.RID))
-        ' Redraws both voucher lists in vdbs when it is set.
+        ' Reloads the voucher list of vdbs and redraws its search list when it is set.
         If Not vdbs Is Nothing Then
-            vdbs.ListViewVoucherDatabase.Items.Refresh()
+            vdbs.RefreshData()
             vdbs.ListViewVoucherDatabaseSearch.Items.Refresh()
         End If
         DialogResult = True
@@ -200,7 +200,7 @@ Class SelectVoucher
         'update Bill
         RefreshBill(bc.getBill(MainInstance.currentRechnung.RID))
         If Not vdbs Is Nothing Then
-            vdbs.ListViewVoucherDatabase.Items.Refresh()
+            vdbs.RefreshData()
             vdbs.ListViewVoucherDatabaseSearch.Items.Refresh()
         End If
         DialogResult = True

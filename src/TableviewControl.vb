@@ -1,14 +1,15 @@
 Imports System.Data.Odbc
 
 ''' <summary>
-''' The table plan: the table tischuebersicht with an open connection, else
-''' LoadAndSaveDatabases.TischuebersichtInfo. Tables keep the order they were added in.
+''' The table plan: the table tischuebersicht with an open connection when
+''' My.Settings.Use_TableShortcuts_From_DB is set, else LoadAndSaveDatabases.TischuebersichtInfo,
+''' which the exit snapshot keeps. Tables keep the order they were added in.
 ''' </summary>
 Public Class TableviewControl
     Private conn As OdbcConnection
 
     Public Sub New(DbConnection As OdbcConnection)
-        conn = DbConnection
+        conn = If(My.Settings.Use_TableShortcuts_From_DB, DbConnection, Nothing)
     End Sub
 
     Public Function getTables() As List(Of TischuebersichtItem)

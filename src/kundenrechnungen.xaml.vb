@@ -24,7 +24,8 @@ Public Class KundenRechnungen
             ' makes the double-click do nothing.
             If My.Computer.FileSystem.FileExists(temp(ListView_Rechnungen.SelectedIndex).Path) Then
                 Dim tempRe As Rechnung = LoadAndSaveDatabases.LoadSpecialRechnung2(temp(ListView_Rechnungen.SelectedIndex).Path)
-                tempRe.Kunde = kunde
+                ' The old bills of all customers (kunde "") keep the customer stored with each bill.
+                If kunde <> "" Then tempRe.Kunde = kunde
                 ' Underscores in the file name become colons. The first and third space-separated
                 ' parts form the viewer's date, so a name with fewer parts throws.
                 Dim tempWin As New RechnungViewer(tempRe, GlobalDbConnection, CDate(Path.GetFileName(temp(ListView_Rechnungen.SelectedIndex).Path).Replace("_", ":").Split(" ")(0) & " " & Path.GetFileName(temp(ListView_Rechnungen.SelectedIndex).Path).Replace("_", ":").Split(" ")(2)))

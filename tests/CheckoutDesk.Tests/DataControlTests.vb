@@ -16,6 +16,7 @@ Public Class DataControlTests
     Public Sub Dispose() Implements IDisposable.Dispose
         conn?.Dispose()
         ClearLists()
+        CheckoutDesk.My.Settings.Reload()
         Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
 
@@ -194,6 +195,8 @@ Public Class DataControlTests
     <Theory, InlineData(True), InlineData(False)>
     Public Sub ShortcutsAndTables_AreReplacedWhole(db As Boolean)
         Dim c As OdbcConnection = Connect(db)
+        CheckoutDesk.My.Settings.Use_ProductShortcuts_From_DB = True
+        CheckoutDesk.My.Settings.Use_TableShortcuts_From_DB = True
         Dim psc As New ProductShortcutControl(c)
         psc.insertProductShortcut(New SchnellzugriffItem("0001", 100, 120, 5, 6))
         psc.insertProductShortcut(New SchnellzugriffItem("0001", 1, 1, 1, 1))
@@ -215,6 +218,15 @@ Public Class DataControlTests
         Assert.Equal(30, tc.getTables()(1).X)
         tc.dropAll()
         Assert.Empty(tc.getTables())
+
+        ' Without these settings the tiles and tables stay in this till's lists, which the exit
+        ' snapshots keep, even with an open connection.
+        CheckoutDesk.My.Settings.Use_ProductShortcuts_From_DB = False
+        CheckoutDesk.My.Settings.Use_TableShortcuts_From_DB = False
+        Call New ProductShortcutControl(c).insertProductShortcut(itm)
+        Call New TableviewControl(c).insertTable(New TischuebersichtItem("Tisch 3", 80, 90, 0, 0))
+        Assert.Equal({"0001"}, SchnellzugriffInfo.Select(Function(s) s.PID))
+        Assert.Equal({"Tisch 3"}, TischuebersichtInfo.Select(Function(t) t.TID))
     End Sub
 
     <Theory, InlineData(True), InlineData(False)>

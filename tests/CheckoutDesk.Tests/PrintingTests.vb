@@ -90,6 +90,19 @@ Public Class PrintingTests
     End Sub
 
     <Fact>
+    Public Sub Gutschein_NamesAKnownCustomerAndKeepsAFreeName()
+        CustomerDatabase.Add(New Kunde("0004", "Müller", "Jörg", "", "", "", "", "", "", "", "", "", "", "", "Herr"))
+        Try
+            Dim g As New Gutschein("0007", 25, "0004", "Oma Erna", "01.03.2024 10:00:00", "")
+            Assert.Equal({"Gross Geschenk", "Gross 25,00 €", "Normal Gutschein-Nr.: 0007", "Normal Für: Oma Erna", "Normal Von: Jörg Müller",
+                          "Normal Ausgestellt: 01.03.2024 10:00:00", "Barcode 0007"},
+                         New PrintVoucher(g, "Geschenk", Nothing).Zeilen().Select(Function(z) z.Art.ToString() & " " & z.Text))
+        Finally
+            CustomerDatabase.Clear()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Kuechenbon_GoesToTheKitchenPrinterAndIsCut()
         Dim produkte As New List(Of Produkt) From {New Produkt("1", "Kaffee", 2.5, "", "10", "A", "", False, 1) With {.Amount = 2}}
         Dim bytes = Gesendet(Sub(port)
