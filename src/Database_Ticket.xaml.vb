@@ -292,7 +292,7 @@ Public Class Database_Ticket
 
         cb_Kunde.Items.Clear()
         cb_Kunde2.Items.Clear()
-        For Each i As Kunde In LoadAndSaveDatabases.CustomerDatabase
+        For Each i As Kunde In New CustomerControl(GlobalDbConnection).getCustomers("")
             cb_Kunde.Items.Add(i.ID)
             cb_Kunde2.Items.Add(i.ID)
         Next

@@ -161,7 +161,7 @@ Partial Public Class Database_Voucher
         cb_fuerKunde2.Items.Clear()
 
 
-        For Each Customer In CustomerDatabase
+        For Each Customer In cc.getCustomers("")
             cb_fuerKunde.Items.Add(Customer.ID)
             cb_fuerKunde2.Items.Add(Customer.ID)
             cb_vonKunde.Items.Add(Customer.ID)
