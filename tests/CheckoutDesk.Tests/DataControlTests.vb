@@ -16,7 +16,8 @@ Public Class DataControlTests
     Public Sub Dispose() Implements IDisposable.Dispose
         conn?.Dispose()
         ClearLists()
-        CheckoutDesk.My.Settings.Reload()
+        CheckoutDesk.My.Settings.Use_ProductShortcuts_From_DB = False
+        CheckoutDesk.My.Settings.Use_TableShortcuts_From_DB = False
         Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
 
