@@ -119,6 +119,8 @@ Public Class LogIn
     End Sub
 
     Private Sub ExitProgram()
+        ' The settings hold the next bill number of the file mode (InvoiceCounterControl).
+        My.Settings.Save()
         LoadAndSaveDatabases.AutoSaveDatabases(My.Settings.WorkingDirectory)
         MainInstance.ni.Visible = False
         If apply_update Then

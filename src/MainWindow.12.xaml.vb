@@ -60,7 +60,8 @@ Partial Public Class MainWindow
     ''' Gibt jeder offenen Rechnung ohne Rechnungsnummer die nächste.
     ''' </summary>
     Private Sub CorrectMissingRnr()
-        For Each r As Rechnung In bc.getBills("")
+        ' A copy: in file mode getBills is the list Rechnungen itself, which updateBill changes.
+        For Each r As Rechnung In New List(Of Rechnung)(bc.getBills(""))
             If r.RNr = "" Then
                 ' The current bill is its own object, so its number is set there.
                 Dim b As Rechnung = If(currentRechnung IsNot Nothing AndAlso currentRechnung.RID = r.RID, currentRechnung, r)

@@ -658,6 +658,8 @@ Partial Public Class MainWindow
             Dim sci As New SelectCopyItems(GlobalDbConnection)
             sci.Owner = Me
             If sci.ShowDialog = True Then
+                ' Moved lines are gone from the current bill: its sums and the screens follow.
+                AktualisiereRechnung()
             End If
         Else
             System.Windows.MessageBox.Show("Bitte markieren Sie mindestens 1 Element.", "Keine Elemente ausgewählt", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Exclamation)
