@@ -65,12 +65,18 @@ Partial Public Class MainWindow
         Dim rr As New Restore_Rechnung
         rr.Owner = Me
         If rr.ShowDialog() = True Then
-            ' Restore_Rechnung adds the bill to Rechnungen, the open bills of the file mode;
-            ' insertBill stores it in the database too.
-            bc.insertBill(Rechnungen(Rechnungen.Count - 1))
-            ListViewRechnungen.ItemsSource = bc.getBills("")
+            SpeichereHinzugefuegteRechnung()
             ListViewRechnungen.Items.Refresh()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' LoadRechnung and Restore_Rechnung add a bill to Rechnungen, the open bills of the file mode;
+    ''' this stores it through BillControl, so the database has it too, and shows the bill list anew.
+    ''' </summary>
+    Private Sub SpeichereHinzugefuegteRechnung()
+        bc.insertBill(Rechnungen(Rechnungen.Count - 1))
+        ListViewRechnungen.ItemsSource = bc.getBills("")
     End Sub
 
     ''' <summary>

@@ -548,10 +548,7 @@ Partial Public Class MainWindow
         dialog.Filter = "Rechnung|" & "*.cdr"
         If dialog.ShowDialog = Forms.DialogResult.OK Then
             LoadRechnung(dialog.FileName)
-            ' LoadRechnung adds the bill to Rechnungen, the open bills of the file mode; insertBill
-            ' stores it in the database too.
-            bc.insertBill(Rechnungen(Rechnungen.Count - 1))
-            ListViewRechnungen.ItemsSource = bc.getBills("")
+            SpeichereHinzugefuegteRechnung()
             ListViewRechnungen.Items.Refresh()
         End If
     End Sub
