@@ -82,7 +82,7 @@ Partial Public Module GlobalModule
 
     ''' <summary>The sale with these four keys, or Nothing; the prices do not take part.</summary>
     Public Function GetProductOnDateStatistics(Datum As String, id As String, user As String, method As Integer, preis As Double, ekpreis As Double) As VerkauftesProdukt
-        Dim methodText As String = If(method = 0, "Bar", If(method = 1, "Unbar", If(method = 2, "Online", "")))
+        Dim methodText As String = Zahlungsart(method)
         Return Verkaufslist.Find(Function(v) v.Datum = Datum AndAlso v.ID = id AndAlso v.Benutzer = user AndAlso v.method = methodText)
     End Function
 #End Region

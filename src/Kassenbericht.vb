@@ -9,6 +9,11 @@ Public Module Kassenbericht
     ''' <summary>The payment methods as AddToStatistics writes them into VerkauftesProdukt.method.</summary>
     Public ReadOnly Zahlungsarten As String() = {"Bar", "Unbar", "Online"}
 
+    ''' <summary>The text of a payment method (MainWindow.Bezahlmethode: 0 Bar, 1 Unbar, 2 Online); "" for any other.</summary>
+    Public Function Zahlungsart(methode As Integer) As String
+        Return If(methode >= 0 AndAlso methode < Zahlungsarten.Length, Zahlungsarten(methode), "")
+    End Function
+
     ''' <summary>
     ''' The value of anzahl(i) pieces of Geldwerte(i), rounded to cents: 3 x 0,10 gives 0,3 and not
     ''' 0,30000000000000004.

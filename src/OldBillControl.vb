@@ -7,17 +7,11 @@ Imports System.Data.Odbc
 ''' LoadAndSaveDatabases.Verkaufslist; getBills and getBill then find nothing.
 ''' </summary>
 Public Class OldBillControl
-    ''' <summary>VerkauftesProdukt.method for the payment methods 0, 1 and 2 (Bar, Unbar, Online).</summary>
-    Private Shared ReadOnly MethodNames As String() = {"Bar", "Unbar", "Online"}
     Private conn As OdbcConnection
 
     Public Sub New(DbConnection As OdbcConnection)
         conn = DbConnection
     End Sub
-
-    Private Shared Function MethodName(method As Integer) As String
-        Return If(method >= 0 AndAlso method < MethodNames.Length, MethodNames(method), "")
-    End Function
 
     ''' <summary>Archives the paid bill r with its lines; nothing happens without a connection.</summary>
     ''' <param name="methode">The payment method as MainWindow.Bezahlmethode: 0 Bar, 1 Unbar, 2 Online.</param>
@@ -26,7 +20,7 @@ Public Class OldBillControl
         If Not IsOpen(conn) Then Return
         InTransaction(conn, Sub(tx)
                                 Run(conn, tx, "INSERT INTO alte_rechnung (rnr, rid, kunde, datum, benutzer, methode, station) VALUES (?, ?, ?, ?, ?, ?, ?)",
-                                    r.RNr, r.RID, r.Kunde, datum, benutzer, MethodName(methode), station)
+                                    r.RNr, r.RID, r.Kunde, datum, benutzer, Zahlungsart(methode), station)
                                 Dim id As Object = Query(conn, tx, "SELECT LAST_INSERT_ID()")(0)(0)
                                 InsertLines(conn, tx, "alte_rechnung_produkt", "alte_rechnung_id", id, 0, r.Products)
                             End Sub)
@@ -77,7 +71,7 @@ Public Class OldBillControl
         End If
         Return sales.FindAll(Function(v) (dates Is Nothing OrElse dates.Count = 0 OrElse dates.Contains(v.Datum)) AndAlso
                                          (benutzer = "" OrElse v.Benutzer = benutzer) AndAlso
-                                         (method = 3 OrElse v.method = MethodName(method)) AndAlso
+                                         (method = 3 OrElse v.method = Zahlungsart(method)) AndAlso
                                          (station = "" OrElse v.Station = station))
     End Function
 End Class

@@ -112,7 +112,7 @@ Partial Public Class PrintBill
         z.Add(Trennlinie(False))
         If Not lieferschein Then
             z.Add(New Zeile(Zeilenart.Gross, Spalten("Summe", Betrag(_summe))))
-            If _methode < 3 Then z.Add(New Zeile(Zeilenart.Normal, "Bezahlt: " & {"Bar", "Unbar", "Online"}(_methode)))
+            If _methode < 3 Then z.Add(New Zeile(Zeilenart.Normal, "Bezahlt: " & Zahlungsart(_methode)))
             z.Add(Trennlinie(True))
         End If
         Hinzu(z, Zeilenart.Mitte, _text)
