@@ -138,6 +138,7 @@ Partial Public Class Einstellungen
     Private Shared Function Beispielrechnung() As Rechnung
         Dim p As New Produkt("1", "Beispielprodukt", 2.5, "", "", "19", "", False, 0)
         p.Amount = 2
+        p.OverAllPrice = 5
         Return New Rechnung("Beispiel", New List(Of Produkt) From {p, New Produkt("2", "Zweites Produkt", 1.2, "", "", "7", "", False, 0)}, False, "Beispiel")
     End Function
 
