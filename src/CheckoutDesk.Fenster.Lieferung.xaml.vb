@@ -5,7 +5,8 @@ Imports System.Windows.Input
 
 Public Class Lieferung
     Dim GlobalDbConnection As OdbcConnection
-    Private pc As ProductControl
+    ''' <summary>The product window's own, so a delivery into an opened product file books there.</summary>
+    Friend pc As ProductControl
     ''' <summary>
     ''' Preview updates from DUD_Amount start only after Loaded; value changes before that are
     ''' ignored.

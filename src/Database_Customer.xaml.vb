@@ -84,11 +84,12 @@ Public Class Database_Customer
 
 
     ''' <summary>
-    ''' Uses the given list as db. cc stays the field instance built with Nothing.
+    ''' Uses the given list (an opened customer file) as db; cc works on that list.
     ''' </summary>
     Public Sub New(database As List(Of Kunde))
         InitializeComponent()
         db = database
+        cc = New CustomerControl(Nothing, database)
     End Sub
 
     ''' <summary>
@@ -238,13 +239,11 @@ Public Class Database_Customer
 #Region "Kunde bearbeiten"
 
     ''' <summary>
-    ''' Registers this window in cdbs, then binds both ListViews to the list instances db and
-    ''' SearchResult. SearchResult is later refilled in place, while db is replaced and rebound by
+    ''' Binds both ListViews to the list instances db and SearchResult (cdbs is set by whoever
+    ''' opens the program's customer window, not by a file window). SearchResult is later refilled in place, while db is replaced and rebound by
     ''' RefreshData.
     ''' </summary>
     Private Sub Database_Customer_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
-        'Einstellen, dass dieses Fenster als Datenbank für Kunden verwendet wird
-        cdbs = Me
         'Kunden anzeigen
         ListViewCustomerDatabase.ItemsSource = db
         'Suchresultate anzeigen

@@ -70,6 +70,7 @@ Public Class Database_Product
         InitializeComponent()
 
         db = database
+        pc = New ProductControl(Nothing, database)
 
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
 
@@ -190,7 +191,6 @@ Public Class Database_Product
     End Sub
 
     Private Sub Database_Product_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        GlobalModule.pdbs = Me
         Me.ListViewProductDatabase.ItemsSource = db
         Me.ListViewProductDatabaseSearch.ItemsSource = SearchResult
         AktualisiereBestandsMarkierung()
@@ -542,7 +542,7 @@ Public Class Database_Product
     End Sub
 
     Private Sub CM_Lieferung_Click(sender As Object, e As RoutedEventArgs) Handles CM_Lieferung.Click
-        Dim nv = New Lieferung(GlobalDbConnection)
+        Dim nv = New Lieferung(GlobalDbConnection) With {.pc = pc}
         nv.Owner = Me
         If Me.ListViewProductDatabase.SelectedItems.Count = 1 Then
             nv.TextBox_Name.Text = Me.db(Me.ListViewProductDatabase.SelectedIndex).ID
@@ -556,7 +556,7 @@ Public Class Database_Product
 
 
     Private Sub CM_Lieferung2_Click(sender As Object, e As RoutedEventArgs) Handles CM_Lieferung2.Click
-        Dim nv = New Lieferung(GlobalDbConnection)
+        Dim nv = New Lieferung(GlobalDbConnection) With {.pc = pc}
         nv.Owner = Me
         If Me.ListViewProductDatabaseSearch.SelectedItems.Count = 1 Then
             nv.TextBox_Name.Text = Me.SearchResult(Me.ListViewProductDatabaseSearch.SelectedIndex).ID

@@ -137,8 +137,6 @@ Public Class Database_Ticket
 
     Private Sub Database_Ticket_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
-        tdbs = Me
-
         ListViewTicketDatabase.ItemsSource = db
         ListViewTicketDatabaseSearch.ItemsSource = SearchResult
 

@@ -120,7 +120,6 @@ Partial Public Class Database_Voucher
     End Sub
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        GlobalModule.vdbs = Me
         ListViewVoucherDatabase.ItemsSource = db
         ListViewVoucherDatabaseSearch.ItemsSource = SearchResult
         ListViewVoucherDatabase.Items.Refresh()

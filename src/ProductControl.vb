@@ -2,13 +2,14 @@ Imports System.Data.Odbc
 
 ''' <summary>
 ''' The product catalogue: the table produkt with an open connection, else
-''' LoadAndSaveDatabases.ProductDatabase. Amount, OverAllPrice and Erledigt are not part of it.
+''' LoadAndSaveDatabases.ProductDatabase (or the list of an opened product file, Liste).
+''' Amount, OverAllPrice and Erledigt are not part of it.
 ''' </summary>
 Public Class ProductControl
     Private ReadOnly store As KeyedTable(Of Produkt)
 
-    Public Sub New(DbConnection As OdbcConnection)
-        store = New KeyedTable(Of Produkt)(DbConnection, "produkt", "id, name, preis, ek_preis, beschr, lager, mwst, bild", ProductDatabase,
+    Public Sub New(DbConnection As OdbcConnection, Optional Liste As List(Of Produkt) = Nothing)
+        store = New KeyedTable(Of Produkt)(DbConnection, "produkt", "id, name, preis, ek_preis, beschr, lager, mwst, bild", If(Liste, ProductDatabase),
                                            Function(p) p.ID,
                                            Function(p) New Object() {p.ID, p.Name, p.Preis, p.EKPreis, p.Beschr, p.Lager, p.MwSt, p.Bild},
                                            AddressOf ReadProdukt)

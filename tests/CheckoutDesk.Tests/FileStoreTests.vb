@@ -77,6 +77,30 @@ Public Class FileStoreTests
     End Sub
 
     <Fact>
+    Public Sub FileWindow_ProductAndCustomerFilesOpenedAlone_AreChangedAndSavedWithoutTheProgramsData()
+        ProductDatabase.Add(New Produkt("0001", "Kasse", 1, "", "∞", "19", "", False, 0))
+        Dim f As String = Path.Combine(dir, "fremd.cdp2")
+        SaveProductDatabase(f, {New Produkt("0001", "Datei", 2, "", "5", "19", "", False, 0)}.ToList)
+        ' As MW.3 opens a .cdp2 given on the command line: its own list, the window's ProductControl on it.
+        Dim products As New List(Of Produkt)
+        LoadProductDatabase(f, True, products)
+        Dim pc As New ProductControl(Nothing, products)
+        pc.insertProduct(New Produkt("0002", "Neu", 3, "", "1", "19", "", False, 0))
+        Assert.True(pc.updateProductStock("0001", 2))
+        Assert.True(pc.dropProduct("0002"))
+        SaveProductDatabase(f, pc.getProducts(""))
+        Dim gespeichert As New List(Of Produkt)
+        LoadProductDatabase(f, True, gespeichert)
+        Assert.Equal({"0001 Datei 7"}, gespeichert.Select(Function(p) p.ID & " " & p.Name & " " & p.Lager))
+        Assert.Equal({"0001 Kasse ∞"}, ProductDatabase.Select(Function(p) p.ID & " " & p.Name & " " & p.Lager))
+        Dim customers As New List(Of Kunde)
+        Dim cc As New CustomerControl(Nothing, customers)
+        cc.insertCustomer(New Kunde("K1", "Datei", "", "", "", "", "", "", "", "", "", "", "", "", ""))
+        Assert.Single(customers)
+        Assert.Empty(CustomerDatabase)
+    End Sub
+
+    <Fact>
     Public Sub ImportOfAnExcelCsv_YesMergesById_NoReplaces()
         ProductDatabase.Add(New Produkt("0001", "alt", 1, "", "", "", "", False, 0))
         ProductDatabase.Add(New Produkt("0002", "bleibt", 1, "", "", "", "", False, 0))
