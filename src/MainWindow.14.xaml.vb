@@ -73,9 +73,22 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' LoadRechnung and Restore_Rechnung add a bill to Rechnungen, the open bills of the file mode;
     ''' this stores it through BillControl, so the database has it too, and shows the bill list anew.
+    ''' If an open bill has its name, another name is asked for as "Neue Rechnung" does; without one
+    ''' the bill goes to the removed bills (Old_Rechnungen) instead.
     ''' </summary>
     Private Sub SpeichereHinzugefuegteRechnung()
-        bc.insertBill(Rechnungen(Rechnungen.Count - 1))
+        Dim r As Rechnung = Rechnungen(Rechnungen.Count - 1)
+        Rechnungen.RemoveAt(Rechnungen.Count - 1)
+        Dim name As String = r.RID
+        Do Until RechnungsnameFrei(name)
+            name = Show_AdvancedInputBox("Bitte geben Sie einen anderen Namen für die Rechnung ein.", name)
+            If name = "" Then
+                Old_Rechnungen.Add(r)
+                Exit Sub
+            End If
+        Loop
+        r.RID = name
+        bc.insertBill(r)
         ListViewRechnungen.ItemsSource = bc.getBills("")
     End Sub
 
