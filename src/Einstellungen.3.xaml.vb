@@ -13,7 +13,7 @@ Partial Public Class Einstellungen
     Private Sub SaveSettings()
         My.Settings.Waehrung = cb_Waehrung.Text
         My.Settings.AutoUpdate = CheckBox_AutoUpdate.IsChecked
-        My.Settings.RechnungsNr = UD_RNr.Value
+        RNrGezeigt = InvoiceCounterControl.setNextNumber(RNrGezeigt, UD_RNr.Value)
         My.Settings.KritischerProduktbestand = Convert.ToInt32(UD_KritPBest.Value)
         My.Settings.Clipboardwatcher = CheckBox_ClipboardWatching.IsChecked
         My.Settings.BillPrefix = TextBox_Prefix.Text

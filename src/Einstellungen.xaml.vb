@@ -14,6 +14,8 @@ Partial Public Class Einstellungen
     ''' </summary>
     Private GlobalDbConnection As System.Data.Odbc.OdbcConnection
     Private uc As UserControl
+    ''' <summary>The bill number UD_RNr showed when loaded or last saved.</summary>
+    Private RNrGezeigt As Integer
     ''' <summary>
     ''' This needs the full name because System.Drawing is imported above and also has a Point. This
     ''' is WPF's point, with Double coordinates in device-independent units rather than pixels.

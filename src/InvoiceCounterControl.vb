@@ -26,4 +26,14 @@ Public Class InvoiceCounterControl
         End If
         Return My.Settings.BillPrefix & number.ToString
     End Function
+
+    ''' <summary>
+    ''' What the settings window saves of its number box: a number typed in becomes the next one;
+    ''' the number the box showed is left alone, since the counter may have gone on since.
+    ''' </summary>
+    ''' <returns>The number the box now stands for.</returns>
+    Public Shared Function setNextNumber(shown As Integer, entered As Integer) As Integer
+        If entered <> shown Then My.Settings.RechnungsNr = entered
+        Return entered
+    End Function
 End Class

@@ -45,6 +45,28 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub SavingTheSettingsAfterSales_GivesNoRepeatedInvoiceNumber()
+        Dim number As Integer = CheckoutDesk.My.Settings.RechnungsNr
+        Try
+            CheckoutDesk.My.Settings.RechnungsNr = 41
+            ' The window's number box is loaded with 41, then two bills are sold in file mode.
+            Dim shown As Integer = CheckoutDesk.My.Settings.RechnungsNr
+            Dim counter As New InvoiceCounterControl(Nothing)
+            counter.getNextNumber()
+            counter.getNextNumber()
+            ' OK with the box untouched, then with a number typed in.
+            shown = InvoiceCounterControl.setNextNumber(shown, shown)
+            Assert.EndsWith("43", counter.getNextNumber())
+            shown = InvoiceCounterControl.setNextNumber(shown, 100)
+            InvoiceCounterControl.setNextNumber(shown, 100)
+            Assert.EndsWith("100", counter.getNextNumber())
+            Assert.EndsWith("101", counter.getNextNumber())
+        Finally
+            CheckoutDesk.My.Settings.RechnungsNr = number
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Filetypes_AreRegisteredAndRemoved()
         Try
             RegisterFiletypes(True)
