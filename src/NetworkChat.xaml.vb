@@ -12,15 +12,19 @@ Public Class NetworkChat
     Public Sub New(DbConnection As OdbcConnection)
         InitializeComponent()
         mc = New MessageControl(DbConnection)
-        ListView_Messages.ItemsSource = Messages
-        RefreshMessages()
     End Sub
 
+    ''' <summary>The messages are read and shown only once the rights check has passed.</summary>
     Private Sub NetworkChat_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' "Chat" in the settings lets users other than the boss in without a password.
         If Eingeloggter_Benutzer.BenutzerRang <> "Chef" And My.Settings.User_Chat = False Then
-            If Not GetAdminRights(Me, MainInstance.GlobalDbConnection, True) Then Close()
+            If Not GetAdminRights(Me, MainInstance.GlobalDbConnection, True) Then
+                Close()
+                Return
+            End If
         End If
+        ListView_Messages.ItemsSource = Messages
+        RefreshMessages()
     End Sub
 
     Private Sub NetworkChat_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing

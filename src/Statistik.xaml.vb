@@ -13,8 +13,19 @@ Public Class Statistik
     Public Sub New(ByVal DbConnection As OdbcConnection)
         InitializeComponent()
         GlobalDbConnection = DbConnection
-        If My.Settings.storage_method_db AndAlso DbConnection IsNot Nothing AndAlso DbConnection.State = ConnectionState.Open Then
-            verkauf = New OldBillControl(DbConnection).getSelledProducts(Nothing, "", MainWindow.Bezahlmethode.Uknown, "")
+    End Sub
+
+    ''' <summary>The sales are read and shown only once the rights check has passed.</summary>
+    Private Sub Statistik_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' "Statistik einsehen" in the settings lets users other than the boss in without a password.
+        If Eingeloggter_Benutzer.BenutzerRang <> "Chef" And My.Settings.User_Stat = False Then
+            If Not GetAdminRights(Me, GlobalDbConnection, True) Then
+                Close()
+                Return
+            End If
+        End If
+        If My.Settings.storage_method_db AndAlso GlobalDbConnection IsNot Nothing AndAlso GlobalDbConnection.State = ConnectionState.Open Then
+            verkauf = New OldBillControl(GlobalDbConnection).getSelledProducts(Nothing, "", MainWindow.Bezahlmethode.Uknown, "")
             gesamt = Produktsummen(verkauf)
         Else
             verkauf = Verkaufslist
@@ -24,16 +35,6 @@ Public Class Statistik
         ' Items.Refresh applies the filter again, so the refresh in AddToStatistics keeps it.
         ListView_Stat.Items.Filter = AddressOf IstSichtbar
         ListView_Gesamt.ItemsSource = gesamt
-    End Sub
-
-    Private Sub Statistik_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        ' "Statistik einsehen" in the settings lets users other than the boss in without a password.
-        If Eingeloggter_Benutzer.BenutzerRang <> "Chef" And My.Settings.User_Stat = False Then
-            If Not GetAdminRights(Me, GlobalDbConnection, True) Then
-                Close()
-                Return
-            End If
-        End If
         RefreshComboBoxes()
         RefreshOverAllStatChart()
     End Sub
