@@ -441,9 +441,9 @@ Partial Public Class MainWindow
         g.Show()
     End Sub
 
-    ''' <summary>Ball Breaker und Mr Worm sind dabei; ein Pong hat das Programm nicht.</summary>
     Private Sub buttonGamePong_Click(sender As Object, e As RoutedEventArgs) Handles buttonGamePong.Click
-        MessageBox.Show("Pong ist in dieser Version von CheckoutDesk nicht enthalten.", "Pong", MessageBoxButton.OK, MessageBoxImage.Information)
+        Dim g As New Game_Pong
+        g.Show()
     End Sub
 #End Region
 

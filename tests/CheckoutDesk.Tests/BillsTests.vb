@@ -42,4 +42,18 @@ Public Class BillsTests
             Assert.StartsWith("MrWormLite", g.Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Pong_OpensAndABallPastASideEdgeScoresForTheOtherSide()
+        Using g As New Game_Pong
+            g.Show()
+            ' Far above the paddles, which stand in the middle: one tick takes the ball past the edge.
+            g.ball_x = 2 : g.ball_y = 5 : g.speed_x = -4
+            g.GameLoop_Tick(Nothing, EventArgs.Empty)
+            Assert.Equal({0, 1}, {g.score_player, g.score_computer})
+            g.ball_x = g.PictureBoxGameCanvas.Width - 12 : g.ball_y = 5 : g.speed_x = 4
+            g.GameLoop_Tick(Nothing, EventArgs.Empty)
+            Assert.Equal({1, 1}, {g.score_player, g.score_computer})
+        End Using
+    End Sub
 End Class
