@@ -138,9 +138,18 @@ Public Class MenuItem
     Public Property CanAddToQuickAccessToolBar As Boolean = True
 End Class
 
-''' <summary>A button that opens its items (menu items) when clicked.</summary>
+''' <summary>
+''' A button that opens its items (menu items) below it when clicked: the SplitButton's menu, opened by
+''' a left click instead of raising Click. A click on an item raises that item's Click and closes the menu.
+''' </summary>
 Public Class DropDownButton
-    Inherits MenuItem
+    Inherits SplitButton
+
+    Protected Overrides Sub OnClick()
+        ContextMenu.PlacementTarget = Me
+        ContextMenu.Placement = Primitives.PlacementMode.Bottom
+        ContextMenu.IsOpen = True
+    End Sub
 End Class
 
 ''' <summary>
