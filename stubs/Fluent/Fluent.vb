@@ -10,7 +10,10 @@ Public Class RibbonWindow
     Inherits Window
 End Class
 
-''' <summary>The ribbon: a tab control of RibbonTabItems; Menu (the backstage) is shown as its first tab.</summary>
+''' <summary>
+''' The ribbon: a tab control of RibbonTabItems; Menu (the backstage) is shown as its first tab. Its
+''' background is the theme's RibbonBackgroundBrush, looked up again whenever the theme is swapped.
+''' </summary>
 <ContentProperty("Tabs")>
 Public Class Ribbon
     Inherits TabControl
@@ -26,6 +29,10 @@ Public Class Ribbon
     Public Property ShowQuickAccessToolBarAboveRibbon As Boolean = True
     Public ReadOnly Property ContextualGroups As New ObservableCollection(Of RibbonContextualTabGroup)
     Private menuTab As TabItem
+
+    Public Sub New()
+        SetResourceReference(BackgroundProperty, "RibbonBackgroundBrush")
+    End Sub
 
     Public ReadOnly Property Tabs As ItemCollection
         Get
