@@ -122,12 +122,15 @@ Public MustInherit Class CommonNumericUpDown(Of T As {Structure, IComparable, IC
         Value = CType(Convert.ChangeType(target, GetType(T)), T)
     End Sub
 
-    ''' <summary>Takes the typed text as the value; text that is no number shows the value again.</summary>
+    ''' <summary>
+    ''' Takes the typed text as the value, read in the current culture as ShowValue writes it (with or
+    ''' without the currency sign); text that is no number shows the value again.
+    ''' </summary>
     Public Sub CommitText()
         Dim parsed As Decimal
         If Text.Trim() = "" Then
             Value = Nothing
-        ElseIf Decimal.TryParse(Text, parsed) Then
+        ElseIf Decimal.TryParse(Text, Globalization.NumberStyles.Currency, Nothing, parsed) Then
             If parsed > Convert.ToDecimal(Maximum) Then parsed = Convert.ToDecimal(Maximum)
             If parsed < Convert.ToDecimal(Minimum) Then parsed = Convert.ToDecimal(Minimum)
             Value = CType(Convert.ChangeType(parsed, GetType(T)), T)
