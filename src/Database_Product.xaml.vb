@@ -140,7 +140,6 @@ Public Class Database_Product
     End Sub
 
     Friend Sub RefreshData()
-        db = pc.getProducts("")
         If separat = False Then
             db = pc.getProducts("")
             Me.ListViewProductDatabase.ItemsSource = db
