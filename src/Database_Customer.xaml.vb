@@ -240,8 +240,8 @@ Public Class Database_Customer
 
     ''' <summary>
     ''' Binds both ListViews to the list instances db and SearchResult (cdbs is set by whoever
-    ''' opens the program's customer window, not by a file window). SearchResult is later refilled in place, while db is replaced and rebound by
-    ''' RefreshData.
+    ''' opens the program's customer window, not by a file window). SearchResult is later refilled
+    ''' in place, while db is replaced and rebound by RefreshData.
     ''' </summary>
     Private Sub Database_Customer_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         'Kunden anzeigen
