@@ -104,9 +104,10 @@ Public Class Chart
                 With e.Graphics
                     Dim counter As Double = 0
                     For Each dv As DiagramValue In _values
-                        ' The largest value reaches the full height. Coordinates are rounded to
-                        ' whole pixels when the Points are built.
-                        Dim hoehe As Double = dv.value * (zeichenfläche.Height) / maxValue
+                        ' The largest value reaches the full height; with no value above 0 every
+                        ' bar is 0 high. Coordinates are rounded to whole pixels when the Points
+                        ' are built.
+                        Dim hoehe As Double = If(maxValue = 0, 0, dv.value * (zeichenfläche.Height) / maxValue)
                         Dim startup As Point = New Point(counter, zeichenfläche.Height - hoehe)
                         counter += balkenbreite
                         Dim startdown As New Point(counter, zeichenfläche.Height)
@@ -117,6 +118,7 @@ Public Class Chart
                         Dim BackgroundGradient As New LinearGradientBrush(startup, startup + dimensions, Color.FromArgb(255, 158, 180, 203), Color.FromArgb(255, 63, 94, 128))
 
                         .FillRectangle(BackgroundGradient, New Rectangle(startup, dimensions))
+                        BackgroundGradient.Dispose()
 
                         'Kante um den Balken
                         .DrawRectangle(Pens.Black, New Rectangle(startup, dimensions))
@@ -172,7 +174,7 @@ Public Class Chart
                 With e.Graphics
                     Dim counter As Double = 0
                     For Each dv As DiagramValue In _values
-                        Dim breite As Double = dv.value * zeichenfläche.Width / maxValue
+                        Dim breite As Double = If(maxValue = 0, 0, dv.value * zeichenfläche.Width / maxValue)
                         Dim startleft As Point = New Point(0, counter)
                         counter += balkenhöhe
                         Dim startright As New Point(breite, counter)
@@ -182,6 +184,7 @@ Public Class Chart
                         Dim BackgroundGradient As New LinearGradientBrush(startleft, startleft + dimensions, Color.FromArgb(255, 158, 180, 203), Color.FromArgb(255, 63, 94, 128))
 
                         .FillRectangle(BackgroundGradient, New Rectangle(startleft, dimensions))
+                        BackgroundGradient.Dispose()
 
                         'Kante um den Balken
                         .DrawRectangle(Pens.Black, New Rectangle(startleft, dimensions))
@@ -230,13 +233,14 @@ Public Class Chart
                     'Stückzahl in Grad umrechnenen
                     For Each dv As DiagramValue In _values
                         ' Each share is converted to degrees, for example values 1, 1 and 2 give
-                        ' 90, 90 and 180 degrees.
-                        Dim stückzahl As Double = dv.value * 360 / summe
+                        ' 90, 90 and 180 degrees. A sum of 0 gives slices of 0 degrees.
+                        Dim stückzahl As Double = If(summe = 0, 0, dv.value * 360 / summe)
                         Dim randomoffset As New Random
                         Dim BackgroundGradient As New LinearGradientBrush(New Point(stückzahl, stückzahl), New Point(zähler + radius, zähler + radius), Color.FromArgb(255, 158, 180, 203), Color.FromArgb(255, 63, 94, 128))
                         ' Slices start where the previous one ended, measured clockwise from the
                         ' positive x axis in degrees.
                         .FillPie(BackgroundGradient, New Rectangle(mittelpunkt.X - radius, mittelpunkt.Y - radius, radius * 2, radius * 2), zähler, stückzahl)
+                        BackgroundGradient.Dispose()
                         zähler += stückzahl
                     Next
 

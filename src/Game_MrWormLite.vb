@@ -45,9 +45,9 @@ Public Class Game_MrWormLite
             d_down = False
         ElseIf e.KeyCode = Keys.Return Then
             NewGame()
-        ElseIf e.KeyCode = Keys.Space Then
+        ElseIf e.KeyCode = Keys.Space AndAlso Not gameover Then
             ' The paint handler draws the pause overlay whenever the timer is off, so a refresh
-            ' shows it at once.
+            ' shows it at once. Before the first game and after a game over only Enter starts.
             GameLoop.Enabled = Not GameLoop.Enabled
             PictureBoxGameCanvas.Refresh()
         End If
@@ -199,7 +199,9 @@ Public Class Game_MrWormLite
         graph.DrawString(score.ToString, font_score, Brushes.Gray, New Point(canvas_size.Width - sizee.Width - 7, 5))
 
         If GameLoop.Enabled = False Then
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(180, 255, 255, 255)), New Rectangle(0, 0, canvas_size.Width, canvas_size.Height))
+            Using schleier As New SolidBrush(Color.FromArgb(180, 255, 255, 255))
+                e.Graphics.FillRectangle(schleier, New Rectangle(0, 0, canvas_size.Width, canvas_size.Height))
+            End Using
             graph.DrawString("MrWorm Lite", font_title, Brushes.Black, New Point(80, 75))
             graph.DrawString(subtitle, font_subtitle, Brushes.Black, New Point(100, 115))
 

@@ -37,11 +37,22 @@ Public Class BillsTests
             g.Show()
             Assert.Contains("Ver.", g.Text)
         End Using
-        Using g As New Game_MrWormLite
+        Using g As New Wurm
             g.Show()
             Assert.StartsWith("MrWormLite", g.Text)
+            ' Before the first Enter there is no game to continue: Space keeps the start screen.
+            g.Taste(Windows.Forms.Keys.Space)
+            Assert.False(g.GameLoop.Enabled)
         End Using
     End Sub
+
+    ''' <summary>Mr Worm, with a key released in its window as the window raises it.</summary>
+    Private Class Wurm
+        Inherits Game_MrWormLite
+        Public Sub Taste(k As Windows.Forms.Keys)
+            OnKeyUp(New Windows.Forms.KeyEventArgs(k))
+        End Sub
+    End Class
 
     <Fact>
     Public Sub Pong_OpensAndABallPastASideEdgeScoresForTheOtherSide()
