@@ -255,12 +255,16 @@ Public Class Game_BallBreaker
         g = Nothing
 
         For Each s In ball_splitter
-            e.Graphics.FillEllipse(New SolidBrush(s.color), New Rectangle(New Point(s.x, s.y), New Size(3, 3)))
+            Using b As New SolidBrush(s.color)
+                e.Graphics.FillEllipse(b, New Rectangle(New Point(s.x, s.y), New Size(3, 3)))
+            End Using
         Next
 
         'Blöcke zeichnen
         For Each blo In blocks
-            e.Graphics.FillRectangle(New SolidBrush(blo.color), New Rectangle(New Point(blo.x, blo.y), New Size(15, 15)))
+            Using b As New SolidBrush(blo.color)
+                e.Graphics.FillRectangle(b, New Rectangle(New Point(blo.x, blo.y), New Size(15, 15)))
+            End Using
         Next
         If GameLoop.Enabled Then
             'Bälle zeichnen
@@ -281,6 +285,8 @@ Public Class Game_BallBreaker
                 pthGrBrush.SurroundColors = colors
 
                 e.Graphics.FillPath(pthGrBrush, circlePath)
+                pthGrBrush.Dispose()
+                circlePath.Dispose()
             Next
         Else
             e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(150, 0, 0, 0)), New Rectangle(New Point(0, 0), canvas_size))

@@ -154,6 +154,7 @@ Public Class LogIn
             MainInstance.MainDeblurAnim.Begin()
         End If
         timer.Stop()
+        If Not e.Cancel AndAlso GlobalDbConnection IsNot Nothing Then RemoveHandler GlobalDbConnection.StateChange, AddressOf DbConnStateChanged
     End Sub
 
 

@@ -130,6 +130,7 @@ Public Class LogIn_Admin
     Private Sub LogIn_Admin_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
         If ExecuteAnims Then MainInstance.MainDeblurAnim.Begin()
         timer.Stop()
+        If GlobalDbConnection IsNot Nothing Then RemoveHandler GlobalDbConnection.StateChange, AddressOf DbConnStateChanged
     End Sub
 
     Private WithEvents timer As New Forms.Timer

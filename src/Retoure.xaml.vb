@@ -68,6 +68,7 @@ Partial Public Class Retoure
 
             ' Doppelte Rechnungsnummer checken, Fehlermeldungen
             If counter = 0 Then
+                Me.ListViewRechnung.ItemsSource = Nothing
                 System.Windows.MessageBox.Show("Es konnte keine Rechnung mit dieser Rechnungsnummer gefunden werden.", "Rechnungsnummer nicht gefunden", MessageBoxButton.OK, MessageBoxImage.Warning)
             ElseIf counter > 1 Then
                 System.Windows.MessageBox.Show("Es wurden mehrere Rechnungen mit der Rechnungsnummer '" & Me.TextBox_SearchKeyword.Text & "' gefunden!", "Fehler im Datenbestand", MessageBoxButton.OK, MessageBoxImage.Warning)

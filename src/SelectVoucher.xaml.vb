@@ -146,7 +146,8 @@ Class SelectVoucher
     End Sub
 
     ''' <summary>
-    ''' Books the whole balance as a negative line, so the rest shown on it is always 0.
+    ''' Books the whole balance as a negative line. The rest shown on it is 0, or the whole balance
+    ''' for a voucher marked infinitely, which keeps it.
     ''' </summary>
     Private Sub Einloesen(gutschein As Gutschein)
         Dim Guthaben As Double
@@ -154,7 +155,7 @@ Class SelectVoucher
         Dim l As List(Of Produkt) = MainInstance.currentRechnung.Products
         ' l is the current bill's own product list, so this also changes the in-memory bill before
         ' it is saved.
-        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -Convert.ToDouble(gutschein.Betrag), "ID: " + gutschein.VID + " | Rest: " + entmayonisiere(0) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
+        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -Convert.ToDouble(gutschein.Betrag), "ID: " + gutschein.VID + " | Rest: " + entmayonisiere(If(gutschein.infinitely, gutschein.Betrag, 0)) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
         bc.updateBill(MainInstance.currentRechnung.RID, New Rechnung(MainInstance.currentRechnung.RID, l, MainInstance.currentRechnung.ClearAfterPay, MainInstance.currentRechnung.RNr, MainInstance.currentRechnung.Kunde))
 
         ' Vouchers with infinitely set keep their balance and can be redeemed again.

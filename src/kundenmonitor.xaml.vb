@@ -58,6 +58,7 @@ Public Class Kundenmonitor
 
     Private Sub Kundenmonitor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         MediaElement_Screensaver.Stop()
+        clock.Stop()
         window_closed = True
     End Sub
 
