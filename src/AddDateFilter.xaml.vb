@@ -81,7 +81,8 @@ Partial Public Class AddDateFilter
 
         If Me.RadioButton_Day.IsChecked = True Then
             stat.ListBox_Date.Items.Add(Me.ComboBox_Date.Text)
-        ElseIf Me.RadioButton_Month.IsChecked = True Then 'Add item to listbox
+        ElseIf Me.RadioButton_Month.IsChecked = True AndAlso Me.ComboBox_Months.Text <> "" Then 'Add item to listbox
+            ' With no sales the month list is empty and there is no month to add.
 
             ' "03.2024" gives month 3 and year 2024.
             Dim checkMonth As Integer = Me.ComboBox_Months.Text.Substring(0, 2)

@@ -85,7 +85,8 @@ Public Class BezahlDetails
         End If
 
 
-        Dim t As Double = Rueckgeld
+        ' Rounded to cents first: 0.1 of change may come out of the subtraction as 0.0999…
+        Dim t As Double = Math.Round(Rueckgeld, 2)
 
         Dim h500, h200, h100, h50, h20, h10, h5, h2, h1 As Integer
         Dim c50, c20, c10, c5, c2, c1 As Integer

@@ -53,7 +53,17 @@ Public Class CalendarPrint
 
     End Sub
     ''' <summary>
-    ''' All rows go on one page because HasMorePages is never set.
+    ''' The rows that the earlier pages of this print job hold; every job starts again at 0.
+    ''' </summary>
+    Private gedruckt As Integer
+
+    Private Sub caldoc_BeginPrint(sender As Object, e As PrintEventArgs) Handles caldoc.BeginPrint
+        gedruckt = 0
+    End Sub
+
+    ''' <summary>
+    ''' Each page takes the rows after those of the earlier pages, until the next would pass the
+    ''' bottom margin; then another page is asked for.
     ''' </summary>
     Private Sub statdoc_PrintPage(sender As Object, e As PrintPageEventArgs) Handles caldoc.PrintPage
 
@@ -61,29 +71,37 @@ Public Class CalendarPrint
         ' 20, 300 and 600.
         Dim y As Integer = 20
         ' Underscores in the returned stamp are shown as colons.
-        e.Graphics.DrawString("CheckoutDesk - Alle Termine - " & GetDateTime(DateFormat.DateAndTime).Replace("_", ":"), New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
+        e.Graphics.DrawString("CheckoutDesk - " & If(RadioButton2.IsChecked = True, "Termine am " & ComboBox1.Text, "Alle Termine") & " - " & GetDateTime(DateFormat.DateAndTime).Replace("_", ":"), New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
         y += 30
         e.Graphics.DrawString("Beginn", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(20, y))
         e.Graphics.DrawString("Bezeichnung", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(300, y))
         e.Graphics.DrawString("Ende", New Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), Brushes.Black, New Point(600, y))
         y += 20
+        Dim zeile As Integer = 0
         ' If neither option is checked, only the headings are printed.
         If RadioButton1.IsChecked = True Then
             For Each apt As Appointment In _myAppointmentsList
+                zeile += 1
+                If zeile <= gedruckt Then Continue For
+                If y + 20 > e.MarginBounds.Bottom Then e.HasMorePages = True : Exit For
                 e.Graphics.DrawString(apt.StartTime.ToString, New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
                 e.Graphics.DrawString(apt.Subject, New Font("Segoe UI", 12), Brushes.Black, New Point(300, y))
                 e.Graphics.DrawString(apt.EndTime.ToString, New Font("Segoe UI", 12), Brushes.Black, New Point(600, y))
                 y += 20
+                gedruckt = zeile
             Next
         ElseIf RadioButton2.IsChecked = True Then
             For Each apt As Appointment In _myAppointmentsList
                 ' ComboBox1.Text must keep the extractdate format, or no row will match.
                 If extractdate(apt.StartTime) = ComboBox1.Text Then
-
+                    zeile += 1
+                    If zeile <= gedruckt Then Continue For
+                    If y + 20 > e.MarginBounds.Bottom Then e.HasMorePages = True : Exit For
                     e.Graphics.DrawString(apt.StartTime.ToString, New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
                     e.Graphics.DrawString(apt.Subject, New Font("Segoe UI", 12), Brushes.Black, New Point(300, y))
                     e.Graphics.DrawString(apt.EndTime.ToString, New Font("Segoe UI", 12), Brushes.Black, New Point(600, y))
                     y += 20
+                    gedruckt = zeile
                 End If
 
             Next

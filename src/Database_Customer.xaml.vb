@@ -272,7 +272,7 @@ Public Class Database_Customer
     End Sub
 
     Private Sub cb_id_TextInput(ByVal sender As System.Object, ByVal e As System.Windows.Input.TextCompositionEventArgs) Handles cb_id.TextInput
-        AktualisiereEdit(e.Text)
+        AktualisiereEdit(cb_id.Text)
     End Sub
 
     ''' <summary>
@@ -759,9 +759,9 @@ Public Class Database_Customer
 #Region "Search"
 
     Private Sub Button_SortSearchID_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_SortSearchID.Click
-        SortItID(SearchResult, IDupordown)
-        IDupordown = Not IDupordown
-        If IDupordown = True Then
+        SortItID(SearchResult, IDSEARCHupordown)
+        IDSEARCHupordown = Not IDSEARCHupordown
+        If IDSEARCHupordown = True Then
 
             TextBlock_SortIDSearch.Text = "▲"
         Else

@@ -294,7 +294,7 @@ Public Class Database_Product
     End Sub
 
     Private Sub cb_id_TextInput(sender As Object, e As TextCompositionEventArgs) Handles cb_id.TextInput
-        AktualisiereEdit(e.Text)
+        AktualisiereEdit(cb_id.Text)
     End Sub
 
     Private Sub AktualisiereEdit(id As String)
@@ -573,7 +573,7 @@ Public Class Database_Product
             If eintrag.Lager = "∞" Then
                 eintrag.BestandMarkierung = "Images\Daten\Bestand\Flag_green.png"
             Else
-                If Convert.ToDouble(eintrag.Lager) > My.Settings.KritischerProduktbestand Then
+                If Convert.ToDouble(eintrag.Lager) >= My.Settings.KritischerProduktbestand Then
                     eintrag.BestandMarkierung = "Images\Daten\Bestand\Flag_green.png"
                 ElseIf Convert.ToDouble(eintrag.Lager) < My.Settings.KritischerProduktbestand And Convert.ToDouble(eintrag.Lager) > 0 Then
                     eintrag.BestandMarkierung = "Images\Daten\Bestand\Flag_yellow.png"
@@ -992,7 +992,7 @@ Public Class Database_Product
         If up = True Then
 
             Dim q = From word In InputDB
-                    Order By word.Lager
+                    Order By If(word.Lager = "∞", Double.PositiveInfinity, Convert.ToDouble(word.Lager))
                     Select word
 
 
@@ -1008,7 +1008,7 @@ Public Class Database_Product
         Else
 
             Dim q = From word In InputDB
-                    Order By word.Lager Descending
+                    Order By If(word.Lager = "∞", Double.PositiveInfinity, Convert.ToDouble(word.Lager)) Descending
                     Select word
 
 

@@ -271,7 +271,7 @@ Public Class Database_Ticket
     End Sub
 
     Private Sub cb_id_TextInput(sender As Object, e As TextCompositionEventArgs) Handles cb_id.TextInput
-        AktualisiereEdit(e.Text)
+        AktualisiereEdit(cb_id.Text)
     End Sub
 
     Sub AktualisiereEditCombobox()

@@ -266,6 +266,10 @@ Partial Public Class Database_Voucher
         btn_delete.IsEnabled = False
     End Sub
     Private Sub btn_edit_Click(sender As Object, e As RoutedEventArgs) Handles btn_edit.Click
+        If Not IsNumeric(txt_betrag2.Text) Then
+            MessageBox.Show("Bitte geben Sie einen numerischen Betrag ein.", "Gutschein konnte nicht geändert werden", MessageBoxButton.OK, MessageBoxImage.Error)
+            Exit Sub
+        End If
         'Eintrag ersetzen
         Dim item As New Gutschein(cb_id.Text, CDbl(txt_betrag2.Text), cb_vonKunde2.Text, cb_fuerKunde2.Text, TextBox_Ausgestellt2.Text, TextBox_Eingelöst2.Text, CheckBox_Massengutschein2.IsChecked)
         If vc.updateVoucher(cb_id.Text, item) = True Then

@@ -19,10 +19,11 @@ Partial Public Class Einstellungen
         My.Settings.BillPrefix = TextBox_Prefix.Text
         My.Settings.IntelliSense = CheckBox_IntelliSense.IsChecked
         My.Settings.ProzRabBez = TextBox_ProzRabBez.Text
-        My.Settings.MwSt_A = Convert.ToDouble(txt_MwSt_A.Text)
-        My.Settings.MwSt_B = Convert.ToDouble(txt_MwSt_B.Text)
-        My.Settings.MwSt_C = Convert.ToDouble(txt_MwSt_C.Text)
-        My.Settings.MwSt_D = Convert.ToDouble(txt_MwSt_D.Text)
+        ' A tax rate field that holds no number keeps the stored rate.
+        If IsNumeric(txt_MwSt_A.Text) Then My.Settings.MwSt_A = Convert.ToDouble(txt_MwSt_A.Text)
+        If IsNumeric(txt_MwSt_B.Text) Then My.Settings.MwSt_B = Convert.ToDouble(txt_MwSt_B.Text)
+        If IsNumeric(txt_MwSt_C.Text) Then My.Settings.MwSt_C = Convert.ToDouble(txt_MwSt_C.Text)
+        If IsNumeric(txt_MwSt_D.Text) Then My.Settings.MwSt_D = Convert.ToDouble(txt_MwSt_D.Text)
         ' Drawer modes are stored as codes 0 to 3. If no radio button in the group is checked, the
         ' previously stored value stays.
         If rb_KassenladeInaktiv.IsChecked = True Then

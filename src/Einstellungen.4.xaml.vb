@@ -282,6 +282,7 @@ Partial Public Class Einstellungen
         Else
             CheckBox_Autostart.IsChecked = True
         End If
+        rk.Close()
 
         'Filetypes
         If IsFileRegisted(".cdp") = False Then
@@ -432,10 +433,11 @@ Partial Public Class Einstellungen
         ' leaves apply_update unchanged.
         If (GlobalModule.updController.checkForUpdatesDialog() = System.Windows.Forms.DialogResult.OK) Then
             If (GlobalModule.updController.showUpdateDialog() = System.Windows.Forms.DialogResult.OK) Then
-                GlobalModule.updController.downloadUpdatesDialog()
-                apply_update = True
-                If AskForExitAfterUpdate() Then
-                    MainInstance.Close()
+                If (GlobalModule.updController.downloadUpdatesDialog() = System.Windows.Forms.DialogResult.OK) Then
+                    apply_update = True
+                    If AskForExitAfterUpdate() Then
+                        MainInstance.Close()
+                    End If
                 End If
             End If
         End If

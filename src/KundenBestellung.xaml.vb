@@ -88,7 +88,7 @@ Public Class Kundenbestellung
             Me.Height = Screen.AllScreens(KB_Screen).Bounds.Height + 2
             Me.Width = Screen.AllScreens(KB_Screen).Bounds.Width + 2
             Me.ResizeMode = Windows.ResizeMode.NoResize
-            ' This locks without setting a password.
+            ' This locks without setting a password, so only a Chef account unlocks it.
             locked = True
         End If
 
@@ -153,8 +153,8 @@ Public Class Kundenbestellung
 
     Private Sub PasswordBox1_KeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs) Handles PasswordBox1.KeyDown
         If e.Key = Windows.Input.Key.Return Then
-            ' The password is only captured here. After the auto-start lock it is still empty, and
-            ' an empty entry matches it.
+            ' The password is only captured here. While it is empty, as after the auto-start lock,
+            ' the lock is lifted only by a Chef account's login.
             If locked = False Then
                 password = PasswordBox1.Password 'Passwort erfassen
                 PasswordBox1.Password = ""
@@ -170,7 +170,7 @@ Public Class Kundenbestellung
                 Me.ResizeMode = Windows.ResizeMode.NoResize
             Else
                 ' This is an exact, case-sensitive string comparison.
-                If PasswordBox1.Password = password Then
+                If If(password = "", GetAdminRights(Me, GlobalDbConnection, False), PasswordBox1.Password = password) Then
                     locked = False 'Zustand ändern
                     PasswordBox1.Visibility = Windows.Visibility.Hidden
                     TextBlock_Password.Visibility = Windows.Visibility.Hidden
@@ -348,9 +348,10 @@ Public Class Kundenbestellung
     Private Sub ComboBox_Rechnungen_SelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles ComboBox_Rechnungen.SelectionChanged
         Try
             ' AddedItems is empty when the selection is cleared, for example by Items.Clear on
-            ' refresh. Index 0 then throws, the catch swallows it, and Bezahlen keeps its state.
+            ' refresh. Index 0 then throws, and with no bill selected Bezahlen is disabled.
             BezahlButton(e.AddedItems(0).ToString)
         Catch ex As Exception
+            Button_Bezahlen.IsEnabled = False
 
         End Try
 

@@ -632,12 +632,13 @@ Partial Public Class MainWindow
             'Update are available
             If (updController.showUpdateDialog() = System.Windows.Forms.DialogResult.OK) Then
                 'Do download
-                updController.downloadUpdatesDialog()
-                ' apply_update is set before the exit question, so it stays True when the user
-                ' chooses not to exit.
-                apply_update = True
-                If AskForExitAfterUpdate() Then
-                    MainInstance.Close()
+                If (updController.downloadUpdatesDialog() = System.Windows.Forms.DialogResult.OK) Then
+                    ' apply_update is set before the exit question, so it stays True when the user
+                    ' chooses not to exit.
+                    apply_update = True
+                    If AskForExitAfterUpdate() Then
+                        MainInstance.Close()
+                    End If
                 End If
 
             End If

@@ -60,13 +60,12 @@ Partial Public Class MainWindow
         ' starts empty, text already on the clipboard at the first tick is processed. An empty
         ' clipboard equals the stored "" and does nothing.
         If My.Computer.Clipboard.GetText() <> lastclipboardtext Then
+            ' This is stored before processing, and later ticks compare against it so the same
+            ' text is not added twice, even by a tick while Einkaufen shows a dialog.
+            lastclipboardtext = My.Computer.Clipboard.GetText()
             TextBox_Eingabe.Text = My.Computer.Clipboard.GetText
             Einkaufen(TextBox_Eingabe.Text)
             Reset()
-
-            ' This is stored only after processing, and later ticks compare against it so the same
-            ' text is not added twice.
-            lastclipboardtext = My.Computer.Clipboard.GetText()
         End If
     End Sub
     ''' <summary>
@@ -354,8 +353,8 @@ Partial Public Class MainWindow
         bcc.updateBill(GlobalModule.MainInstance.currentRechnung.RID, GlobalModule.MainInstance.currentRechnung)
     End Sub
     Private Sub Event_CheckboxInBillChanged()
-        AktualisiereRechnungsuebersicht()
         SendBillOverNetwork()
+        AktualisiereRechnungsuebersicht()
     End Sub
     Private last_Point As New System.Windows.Point
     Private last_Size As New System.Windows.Size
@@ -616,18 +615,18 @@ Partial Public Class MainWindow
             currentRechnung.Products(currentRechnung.Products.IndexOf(item)).Erledigt = True
         Next
 
+        bc.updateBill(currentRechnung.RID, currentRechnung)
         AktualisiereRechnungsuebersicht()
         ListViewRechnung.Items.Refresh()
-        bc.updateBill(currentRechnung.RID, currentRechnung)
 
     End Sub
     Private Sub buttonMarkAusstehend_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles buttonMarkAusstehend.Click, buttonMarkAusstehend2.Click
         For Each item As Produkt In ListViewRechnung.SelectedItems
             currentRechnung.Products(currentRechnung.Products.IndexOf(item)).Erledigt = False
         Next
+        bc.updateBill(currentRechnung.RID, currentRechnung)
         AktualisiereRechnungsuebersicht()
         ListViewRechnung.Items.Refresh()
-        bc.updateBill(currentRechnung.RID, currentRechnung)
 
     End Sub
 
@@ -638,18 +637,18 @@ Partial Public Class MainWindow
         For Each item As Produkt In currentRechnung.Products
             item.Erledigt = True
         Next
+        bc.updateBill(currentRechnung.RID, currentRechnung)
         AktualisiereRechnungsuebersicht()
         ListViewRechnung.Items.Refresh()
-        bc.updateBill(currentRechnung.RID, currentRechnung)
     End Sub
 
     Private Sub chk_Products_Unchecked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles chk_Products.Unchecked
         For Each item As Produkt In currentRechnung.Products
             item.Erledigt = False
         Next
+        bc.updateBill(currentRechnung.RID, currentRechnung)
         AktualisiereRechnungsuebersicht()
         ListViewRechnung.Items.Refresh()
-        bc.updateBill(currentRechnung.RID, currentRechnung)
     End Sub
 
 

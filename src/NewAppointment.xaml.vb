@@ -26,12 +26,13 @@ Public Class NewAppointment
             cal.SetAppointments()
             Me.Close()
         Else
-            ' changeid is a list index. The edited entry is removed, rebuilt with ID changeid + 1
-            ' and appended, so it moves to the end of the list.
+            ' changeid is a list index. The edited entry is removed, rebuilt with its own ID and
+            ' appended, so it moves to the end of the list.
+            Dim id As Integer = _myAppointmentsList(changeid).AppointmentID
             _myAppointmentsList.RemoveAt(changeid)
             Dim x As New Appointment
 
-            x.AppointmentID = changeid + 1
+            x.AppointmentID = id
             x.StartTime = New DateTime(Calendar_Start.SelectedDate.Value.Year, Calendar_Start.SelectedDate.Value.Month, Calendar_Start.SelectedDate.Value.Day, IUD_HR_Start.Value, IUD_MIN_START.Value, 0)
             x.EndTime = New DateTime(Calendar_End.SelectedDate.Value.Year, Calendar_End.SelectedDate.Value.Month, Calendar_End.SelectedDate.Value.Day, IUD_HR_End.Value, IUD_MIN_End.Value, 0)
             x.Subject = TextBox_Description.Text

@@ -120,6 +120,9 @@ Partial Public Class SelectCopyItems
             Else
                 MessageBox.Show("Bitte geben Sie einen Namen für die neue Rechnung ein.", "Kein Rechnungsname eingegeben", MessageBoxButton.OK, MessageBoxImage.Warning)
             End If
+        ElseIf ComboBox_Existing.Text = GlobalModule.MainInstance.currentRechnung.RID Then
+            ' The lines are on this bill already: moving them there would store them twice.
+            MessageBox.Show("Die Produkte stehen bereits auf der Rechnung '" + ComboBox_Existing.Text + "'.", "Ungültige Rechnung", MessageBoxButton.OK, MessageBoxImage.Warning)
         Else
             Dim bill As Rechnung = bc.getBill(ComboBox_Existing.Text)
 

@@ -28,9 +28,10 @@ Public Class updateController
         Return DialogResult.Cancel
     End Function
 
-    ''' <summary>Downloads the found updates: there are none.</summary>
-    Public Sub downloadUpdatesDialog()
-    End Sub
+    ''' <summary>Downloads the found updates: there are none, so it answers Cancel.</summary>
+    Public Function downloadUpdatesDialog() As DialogResult
+        Return DialogResult.Cancel
+    End Function
 
     ''' <summary>Installs downloaded updates: there are none.</summary>
     Public Sub applyUpdate()
