@@ -18,6 +18,31 @@ Imports System.Windows.Shell
 Imports Fluent
 Imports System.Net.Sockets
 Imports System.Windows.Markup
+Imports System.Data.OleDb
+Imports System.Drawing.Printing
+Imports System.Drawing.Text
+Imports System.Windows.Automation
+Imports System.Windows.Media.Animation
+Imports Xceed.Wpf.Toolkit
+Imports Microsoft.Win32
+Imports System.Media
+Imports WinForms = System.Windows.Forms
+Imports CheckoutDesk.Translation
+Imports GeneralTools
+Imports DatenaustauschDLL
+Imports System.Windows.Controls.Primitives
+Imports System.Data.SqlClient
+Imports CheckoutDesk.CDAdressverwaltung.BusinessLogicLayer
+Imports CheckoutDesk.CDAdressverwaltung.DatabaseLayer
+Imports CheckoutDesk.CDAdressverwaltung.FormsLayer
+Imports CheckoutDesk.CDArtikelverwaltung.BusinessLogicLayer
+Imports CheckoutDesk.CDArtikelverwaltung.DatabaseLayer
+Imports CheckoutDesk.CDArtikelverwaltung.FormsLayer
+Imports CheckoutDesk.CDInvoice.BusinessLogicLayer
+Imports CheckoutDesk.CDInvoice.DatabaseLayer
+Imports CheckoutDesk.CDInvoice.FormsLayer
+Imports CheckoutDesk.CheckoutDesk
+Imports updateSystemDotNet.Controller
 
 
 Partial Public Class MainWindow
@@ -72,6 +97,10 @@ Partial Public Class MainWindow
 
 
 #Region "Globale Declarations"
+
+#End Region
+
+#Region "Properties"
 
 #End Region
 

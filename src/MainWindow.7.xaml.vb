@@ -1,4 +1,0 @@
-Partial Public Class MainWindow
-    Inherits Fluent.RibbonWindow
-
-End Class
