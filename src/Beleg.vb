@@ -189,7 +189,7 @@ Public Class Beleg
     ''' Ein Geldbetrag mit zwei Nachkommastellen und der Währung, z.B. "2,50 €".
     ''' </summary>
     Protected Shared Function Betrag(ByVal wert As Double) As String
-        Return entmayonisiere(wert) & " " & My.Settings.Waehrung
+        Return FormatBetrag(wert) & " " & My.Settings.Waehrung
     End Function
 
     ''' <summary>

@@ -67,10 +67,10 @@ Public Class BezahlDetails
     Private Sub Aktualisiere()
         Gegeben = Convert.ToDouble(txt_Gegeben.Text)
         Rueckgeld = Gegeben - ZuZahlen
-        lbl_Rueckgeld.Text = entmayonisiere(Rueckgeld) & " " & My.Settings.Waehrung
+        lbl_Rueckgeld.Text = FormatBetrag(Rueckgeld) & " " & My.Settings.Waehrung
         ' lbl_Rueckgeld2 is a blurred white copy layered behind lbl_Rueckgeld, so both must always
         ' get the same text.
-        lbl_Rueckgeld2.Text = entmayonisiere(Rueckgeld) & " " & My.Settings.Waehrung
+        lbl_Rueckgeld2.Text = FormatBetrag(Rueckgeld) & " " & My.Settings.Waehrung
 
         ' A shortfall turns the amount red and blurs the payout grid, since its counts are all 0
         ' then. The values in the Else branch restore the normal look.
@@ -237,7 +237,7 @@ Public Class BezahlDetails
     Private Sub Button_1C_Click(sender As Object, e As RoutedEventArgs) Handles Button_1C.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 0.01)
+            txt_Gegeben.Text = FormatBetrag(nummer + 0.01)
         Else
             txt_Gegeben.Text = "0,01"
         End If
@@ -246,7 +246,7 @@ Public Class BezahlDetails
     Private Sub Button_2C_Click(sender As Object, e As RoutedEventArgs) Handles Button_2C.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 0.02)
+            txt_Gegeben.Text = FormatBetrag(nummer + 0.02)
         Else
             txt_Gegeben.Text = "0,02"
         End If
@@ -255,7 +255,7 @@ Public Class BezahlDetails
     Private Sub Button_5C_Click(sender As Object, e As RoutedEventArgs) Handles Button_5C.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 0.05)
+            txt_Gegeben.Text = FormatBetrag(nummer + 0.05)
         Else
             txt_Gegeben.Text = "0,05"
         End If
@@ -264,7 +264,7 @@ Public Class BezahlDetails
     Private Sub Button_10C_Click(sender As Object, e As RoutedEventArgs) Handles Button_10C.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 0.1)
+            txt_Gegeben.Text = FormatBetrag(nummer + 0.1)
         Else
             txt_Gegeben.Text = "0,1"
         End If
@@ -273,7 +273,7 @@ Public Class BezahlDetails
     Private Sub Button_20C_Click(sender As Object, e As RoutedEventArgs) Handles Button_20C.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 0.2)
+            txt_Gegeben.Text = FormatBetrag(nummer + 0.2)
         Else
             txt_Gegeben.Text = "0,2"
         End If
@@ -282,7 +282,7 @@ Public Class BezahlDetails
     Private Sub Button_50C_Click(sender As Object, e As RoutedEventArgs) Handles Button_50C.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 0.5)
+            txt_Gegeben.Text = FormatBetrag(nummer + 0.5)
         Else
             txt_Gegeben.Text = "0,5"
         End If
@@ -291,7 +291,7 @@ Public Class BezahlDetails
     Private Sub Button_1E_Click(sender As Object, e As RoutedEventArgs) Handles Button_1E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 1)
+            txt_Gegeben.Text = FormatBetrag(nummer + 1)
         Else
             txt_Gegeben.Text = "1"
         End If
@@ -300,7 +300,7 @@ Public Class BezahlDetails
     Private Sub Button_2E_Click(sender As Object, e As RoutedEventArgs) Handles Button_2E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 2)
+            txt_Gegeben.Text = FormatBetrag(nummer + 2)
         Else
             txt_Gegeben.Text = "2"
         End If
@@ -309,7 +309,7 @@ Public Class BezahlDetails
     Private Sub Button_5E_Click(sender As Object, e As RoutedEventArgs) Handles Button_5E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 5)
+            txt_Gegeben.Text = FormatBetrag(nummer + 5)
         Else
             txt_Gegeben.Text = "5"
         End If
@@ -318,7 +318,7 @@ Public Class BezahlDetails
     Private Sub Button_10E_Click(sender As Object, e As RoutedEventArgs) Handles Button_10E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 10)
+            txt_Gegeben.Text = FormatBetrag(nummer + 10)
         Else
             txt_Gegeben.Text = "10"
         End If
@@ -327,7 +327,7 @@ Public Class BezahlDetails
     Private Sub Button_20E_Click(sender As Object, e As RoutedEventArgs) Handles Button_20E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 20)
+            txt_Gegeben.Text = FormatBetrag(nummer + 20)
         Else
             txt_Gegeben.Text = "20"
         End If
@@ -336,7 +336,7 @@ Public Class BezahlDetails
     Private Sub Button_50E_Click(sender As Object, e As RoutedEventArgs) Handles Button_50E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 50)
+            txt_Gegeben.Text = FormatBetrag(nummer + 50)
         Else
             txt_Gegeben.Text = "50"
         End If
@@ -345,7 +345,7 @@ Public Class BezahlDetails
     Private Sub Button_100E_Click(sender As Object, e As RoutedEventArgs) Handles Button_100E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 100)
+            txt_Gegeben.Text = FormatBetrag(nummer + 100)
         Else
             txt_Gegeben.Text = "100"
         End If
@@ -354,7 +354,7 @@ Public Class BezahlDetails
     Private Sub Button_200E_Click(sender As Object, e As RoutedEventArgs) Handles Button_200E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 200)
+            txt_Gegeben.Text = FormatBetrag(nummer + 200)
         Else
             txt_Gegeben.Text = "200"
         End If
@@ -363,7 +363,7 @@ Public Class BezahlDetails
     Private Sub Button_500E_Click(sender As Object, e As RoutedEventArgs) Handles Button_500E.Click
         Dim nummer As Double = 0.0
         If Double.TryParse(txt_Gegeben.Text, nummer) Then
-            txt_Gegeben.Text = entmayonisiere(nummer + 500)
+            txt_Gegeben.Text = FormatBetrag(nummer + 500)
         Else
             txt_Gegeben.Text = "500"
         End If

@@ -696,8 +696,8 @@ Public Class Database_Product
                 End If
                 e.Graphics.DrawString(PrintDB(i).ID, New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
                 e.Graphics.DrawString(PrintDB(i).Name, New Font("Segoe UI", 12), Brushes.Black, New Point(210, y))
-                e.Graphics.DrawString(entmayonisiere(PrintDB(i).Preis), New Font("Segoe UI", 12), Brushes.Black, New Point(420, y))
-                e.Graphics.DrawString(entmayonisiere(PrintDB(i).EKPreis), New Font("Segoe UI", 12), Brushes.Black, New Point(520, y))
+                e.Graphics.DrawString(FormatBetrag(PrintDB(i).Preis), New Font("Segoe UI", 12), Brushes.Black, New Point(420, y))
+                e.Graphics.DrawString(FormatBetrag(PrintDB(i).EKPreis), New Font("Segoe UI", 12), Brushes.Black, New Point(520, y))
                 e.Graphics.DrawString(PrintDB(i).Lager.ToString, New Font("Segoe UI", 12), Brushes.Black, New Point(630, y))
                 e.Graphics.DrawString(PrintDB(i).MwSt, New Font("Segoe UI", 12), Brushes.Black, New Point(720, y))
 
@@ -745,8 +745,8 @@ Public Class Database_Product
                 End If
                 e.Graphics.DrawString(PrintDB(i).ID, New Font("Segoe UI", 12), Brushes.Black, New Point(20, y))
                 e.Graphics.DrawString(PrintDB(i).Name, New Font("Segoe UI", 12), Brushes.Black, New Point(230, y))
-                e.Graphics.DrawString(entmayonisiere(PrintDB(i).Preis), New Font("Segoe UI", 12), Brushes.Black, New Point(640, y))
-                e.Graphics.DrawString(entmayonisiere(PrintDB(i).EKPreis), New Font("Segoe UI", 12), Brushes.Black, New Point(740, y))
+                e.Graphics.DrawString(FormatBetrag(PrintDB(i).Preis), New Font("Segoe UI", 12), Brushes.Black, New Point(640, y))
+                e.Graphics.DrawString(FormatBetrag(PrintDB(i).EKPreis), New Font("Segoe UI", 12), Brushes.Black, New Point(740, y))
                 e.Graphics.DrawString(PrintDB(i).Lager.ToString, New Font("Segoe UI", 12), Brushes.Black, New Point(850, y))
                 e.Graphics.DrawString(PrintDB(i).MwSt, New Font("Segoe UI", 12), Brushes.Black, New Point(950, y))
 

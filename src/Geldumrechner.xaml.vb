@@ -34,7 +34,7 @@ Public Class Geldumrechner
         If ComboBox_Von.SelectedItem Is Nothing OrElse ComboBox_Nach.SelectedItem Is Nothing OrElse Not Double.TryParse(TextBox_Betrag.Text, betrag) Then
             TextBlock_Ergebnis.Text = ""
         Else
-            TextBlock_Ergebnis.Text = entmayonisiere(Waehrung.Umrechnen(betrag, ComboBox_Von.SelectedItem, ComboBox_Nach.SelectedItem)) & " " & CType(ComboBox_Nach.SelectedItem, Waehrung).Waehrungssymbol
+            TextBlock_Ergebnis.Text = FormatBetrag(Waehrung.Umrechnen(betrag, ComboBox_Von.SelectedItem, ComboBox_Nach.SelectedItem)) & " " & CType(ComboBox_Nach.SelectedItem, Waehrung).Waehrungssymbol
         End If
     End Sub
 

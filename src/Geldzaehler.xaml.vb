@@ -6,7 +6,7 @@ Public Class Geldzaehler
     Public Sub New()
         InitializeComponent()
         For Each wert As Double In Geldwerte
-            Dim beschriftung As New TextBlock With {.Text = entmayonisiere(wert) & " " & My.Settings.Waehrung, .FontSize = 14, .VerticalAlignment = VerticalAlignment.Center}
+            Dim beschriftung As New TextBlock With {.Text = FormatBetrag(wert) & " " & My.Settings.Waehrung, .FontSize = 14, .VerticalAlignment = VerticalAlignment.Center}
             Dim anzahl As New Xceed.Wpf.Toolkit.IntegerUpDown With {.Minimum = 0, .Value = 0, .Margin = New Thickness(0, 2, 0, 2)}
             Grid_Werte.RowDefinitions.Add(New RowDefinition With {.Height = GridLength.Auto})
             Grid.SetRow(beschriftung, Zaehler.Count)
@@ -21,7 +21,7 @@ Public Class Geldzaehler
     End Sub
 
     Private Sub Zaehle()
-        TextBlock_Summe.Text = "Summe: " & entmayonisiere(Geldsumme(Zaehler.Select(Function(z) If(z.Value, 0)).ToArray)) & " " & My.Settings.Waehrung
+        TextBlock_Summe.Text = "Summe: " & FormatBetrag(Geldsumme(Zaehler.Select(Function(z) If(z.Value, 0)).ToArray)) & " " & My.Settings.Waehrung
     End Sub
 
     Private Sub Geldzaehler_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing

@@ -11,7 +11,7 @@ End Enum
 ''' <summary>The program's helpers that need no window; the window-bound part is in another file.</summary>
 Partial Public Module GlobalModule
     ''' <summary>Money as text: two decimals in the current culture, e.g. 2.5 gives "2,50" in German.</summary>
-    Public Function entmayonisiere(Betrag As Double) As String
+    Public Function FormatBetrag(Betrag As Double) As String
         Return Format(Betrag, "0.00")
     End Function
 

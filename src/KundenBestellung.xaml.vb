@@ -195,7 +195,7 @@ Public Class Kundenbestellung
         For Each p In CurrentBestellung
             price = price + Convert.ToDouble(p.Preis)
         Next
-        TextBlock_Zwischensumme.Text = "Preis: " & entmayonisiere(price) & " " & My.Settings.Waehrung
+        TextBlock_Zwischensumme.Text = "Preis: " & FormatBetrag(price) & " " & My.Settings.Waehrung
         TextBlock_Produktzahl.Text = "Produkte: " & amount.ToString
         ' Send and Cancel are only enabled for a non-empty cart.
         If amount = 0 Then
@@ -368,11 +368,11 @@ Public Class Kundenbestellung
             Next
 
             If (GlobalDbConnection IsNot Nothing) AndAlso GlobalDbConnection.State = ConnectionState.Open Then
-                ShowInfoPanel("Zu zahlen: " & entmayonisiere(sum) & My.Settings.Waehrung & Environment.NewLine & "Bitte haben Sie einen Moment Geduld, dem Personal wurde ein Zeichen zum Bezahlen gegeben.")
+                ShowInfoPanel("Zu zahlen: " & FormatBetrag(sum) & My.Settings.Waehrung & Environment.NewLine & "Bitte haben Sie einen Moment Geduld, dem Personal wurde ein Zeichen zum Bezahlen gegeben.")
                 Dim sc As New SpecialMessagesControl(GlobalDbConnection)
                 sc.sendMessage(Environment.MachineName & " - " & Rechnung.RID, 1)
             Else
-                ShowInfoPanel("Zu zahlen: " & entmayonisiere(sum) & My.Settings.Waehrung & Environment.NewLine & "Nicht mit Netzwerk verbunden. Es wurde kein Bezahlhinweis an das Personal gesendet.")
+                ShowInfoPanel("Zu zahlen: " & FormatBetrag(sum) & My.Settings.Waehrung & Environment.NewLine & "Nicht mit Netzwerk verbunden. Es wurde kein Bezahlhinweis an das Personal gesendet.")
             End If
         Else
             ShowInfoPanel("Fehler: Die angegebene Rechnung existiert nicht mehr.")

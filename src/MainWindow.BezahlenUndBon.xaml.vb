@@ -44,7 +44,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub buttonBezahlenUmrechnen_Click(sender As Object, e As RoutedEventArgs) Handles buttonBezahlenUmrechnen.Click
         buttonUmrechner_Click(sender, e)
-        gu.TextBox_Betrag.Text = entmayonisiere(ZuZahlen)
+        gu.TextBox_Betrag.Text = FormatBetrag(ZuZahlen)
     End Sub
 
     Private Sub buttonGutschein_Click(sender As Object, e As RoutedEventArgs) Handles buttonGutschein.Click

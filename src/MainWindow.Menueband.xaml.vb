@@ -77,9 +77,9 @@ Partial Public Class MainWindow
         End If
 
         If useBezahlvorgangValues Then
-            km.Label_Price.Content = entmayonisiere(ZuZahlen) & " " & My.Settings.Waehrung
+            km.Label_Price.Content = FormatBetrag(ZuZahlen) & " " & My.Settings.Waehrung
         Else
-            km.Label_Price.Content = entmayonisiere(GetCurrentPrice()) & " " & My.Settings.Waehrung
+            km.Label_Price.Content = FormatBetrag(GetCurrentPrice()) & " " & My.Settings.Waehrung
         End If
         'Wenn ein Bezahlvorgangs-Textfeld geändert wurde, nutze Bezahlvorgangs-Werte
         Dim gegeben As Double = 0
@@ -95,16 +95,16 @@ Partial Public Class MainWindow
             rueck = GetCurrentPrice() - gegeben
         End If
 
-        km.Label_Gegeben.Content = entmayonisiere(gegeben) & " " & My.Settings.Waehrung
+        km.Label_Gegeben.Content = FormatBetrag(gegeben) & " " & My.Settings.Waehrung
         ' rueck is amount due minus given. With 12.50 due and 20 given, rueck is -7.50 and 7.50 is
         ' shown in black as change. With 10 given, rueck is 2.50 and it is shown in red as still
         ' to pay. A balance of exactly 0 counts as change.
         If rueck <= 0 Then
-            km.Label_Rueck.Content = entmayonisiere(Math.Abs(rueck)) & " " & My.Settings.Waehrung
+            km.Label_Rueck.Content = FormatBetrag(Math.Abs(rueck)) & " " & My.Settings.Waehrung
             km.Label_Rueck.Foreground = Brushes.Black
             km.Label_Rueck_Caption.Content = "Rückgeld:"
         Else
-            km.Label_Rueck.Content = entmayonisiere(rueck) & " " & My.Settings.Waehrung
+            km.Label_Rueck.Content = FormatBetrag(rueck) & " " & My.Settings.Waehrung
             km.Label_Rueck.Foreground = Brushes.Red
             km.Label_Rueck_Caption.Content = "Noch zu zahlen:"
         End If

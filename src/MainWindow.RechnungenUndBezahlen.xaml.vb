@@ -214,7 +214,7 @@ Partial Public Class MainWindow
         For Each s As SchnellzugriffItem In New ProductShortcutControl(GlobalDbConnection).getProductShortcuts()
             Dim p As Produkt = pc.getProduct(s.PID)
             ' A tile whose product is gone, or that holds another command, shows its text.
-            Dim b As SGButton = If(p Is Nothing, New SGButton(s.PID, s.PID, "", ""), New SGButton(p.ID, p.Name, p.Bild, entmayonisiere(p.Preis) & " " & My.Settings.Waehrung))
+            Dim b As SGButton = If(p Is Nothing, New SGButton(s.PID, s.PID, "", ""), New SGButton(p.ID, p.Name, p.Bild, FormatBetrag(p.Preis) & " " & My.Settings.Waehrung))
             Platziere(b, s.X, s.Y, s.Width, s.Height)
             AddHandler b.MainBtnClick, AddressOf Schnellzugriff_Click
             Verschiebbar(b)
@@ -315,7 +315,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Sub refreshSum()
         ZuZahlen = GetCurrentPrice()
-        lbl_ZuZahlen.Text = entmayonisiere(ZuZahlen) & " " & My.Settings.Waehrung
+        lbl_ZuZahlen.Text = FormatBetrag(ZuZahlen) & " " & My.Settings.Waehrung
         BerechneRueckgeld()
     End Sub
 
@@ -334,7 +334,7 @@ Partial Public Class MainWindow
             TextBlock_Rueckgeld.Text = "Noch zu zahlen:"
             lbl_Rueckgeld.Foreground = Brushes.Red
         End If
-        lbl_Rueckgeld.Text = entmayonisiere(Math.Abs(rueck)) & " " & My.Settings.Waehrung
+        lbl_Rueckgeld.Text = FormatBetrag(Math.Abs(rueck)) & " " & My.Settings.Waehrung
         AktualisiereKundenmonitor(True)
     End Sub
 

@@ -154,7 +154,7 @@ Partial Public Class MainWindow
                 Bezahlen(False)
             End If
             ZuZahlen = GetCurrentPrice()
-            lbl_ZuZahlen.Text = entmayonisiere(ZuZahlen) & " " & My.Settings.Waehrung
+            lbl_ZuZahlen.Text = FormatBetrag(ZuZahlen) & " " & My.Settings.Waehrung
             BerechneRueckgeld()
         End If
     End Sub

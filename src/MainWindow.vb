@@ -295,7 +295,7 @@ Partial Public Class MainWindow
                 prod.OverAllPrice = CDbl(prod.Preis) * prod.Amount
             Next
         End If
-        lbl_Price.Text = "Preis: " & entmayonisiere(GetCurrentPrice()) & " " & My.Settings.Waehrung
+        lbl_Price.Text = "Preis: " & FormatBetrag(GetCurrentPrice()) & " " & My.Settings.Waehrung
     End Sub
     ''' <summary>
     ''' Updatet die Rechnung und alle Tabs.
@@ -335,7 +335,7 @@ Partial Public Class MainWindow
                 For Each i As Produkt In b.Products
                     ' Only pending lines whose ID ru does not forbid are shown.
                     If Not ru.IsProductForbidden(i.ID) AndAlso Not i.Erledigt Then
-                        RechnungsuebersichtItems.Add(New RechnungsuebersichtItem(i.ID, i.Name, entmayonisiere(i.Preis) & " (" & entmayonisiere(i.OverAllPrice) & ")", i.Beschr, i.Lager, i.MwSt, i.Bild, item.RID, i.Amount.ToString))
+                        RechnungsuebersichtItems.Add(New RechnungsuebersichtItem(i.ID, i.Name, FormatBetrag(i.Preis) & " (" & FormatBetrag(i.OverAllPrice) & ")", i.Beschr, i.Lager, i.MwSt, i.Bild, item.RID, i.Amount.ToString))
                     End If
                 Next
             End If

@@ -21,7 +21,7 @@ Partial Public Class RechnungViewer
 
         TextBlock_RNr.Text = "Rechnungsnummer: " + _r.RNr
 
-        TextBlock_Summe.Text = "Summe: " + GlobalModule.entmayonisiere(BerechneSumme(_r.Products)) + My.Settings.Waehrung
+        TextBlock_Summe.Text = "Summe: " + GlobalModule.FormatBetrag(BerechneSumme(_r.Products)) + My.Settings.Waehrung
 
         _date = selledDate
 

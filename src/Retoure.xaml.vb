@@ -102,7 +102,7 @@ Partial Public Class Retoure
                 anyProduct = True
             End If
         Next
-        Me.TextBlock_Summe.Text = "Retoure-Summe: " & entmayonisiere(msNumber) & " " & My.Settings.Waehrung
+        Me.TextBlock_Summe.Text = "Retoure-Summe: " & FormatBetrag(msNumber) & " " & My.Settings.Waehrung
 
         ' Auszahlen- und Gutscheinbutton anpassen
         Me.Button_Auszahlen.IsEnabled = anyProduct

@@ -91,7 +91,7 @@ Class SelectVoucher
                     Betrag = Convert.ToDouble(v.Betrag) - MainInstance.ZuZahlen
                 End If
                 ' No is the default answer.
-                If MessageBox.Show("Möchten Sie den Restbetrag in Höhe von " + entmayonisiere(Betrag) + My.Settings.Waehrung + " auszahlen?", "Restbetrag auszahlen?", MessageBoxButton.YesNo,
+                If MessageBox.Show("Möchten Sie den Restbetrag in Höhe von " + FormatBetrag(Betrag) + My.Settings.Waehrung + " auszahlen?", "Restbetrag auszahlen?", MessageBoxButton.YesNo,
                     MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.Yes Then
                     Einloesen(v)
                 Else
@@ -155,7 +155,7 @@ Class SelectVoucher
         Dim l As List(Of Produkt) = MainInstance.currentRechnung.Products
         ' l is the current bill's own product list, so this also changes the in-memory bill before
         ' it is saved.
-        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -Convert.ToDouble(gutschein.Betrag), "ID: " + gutschein.VID + " | Rest: " + entmayonisiere(If(gutschein.infinitely, gutschein.Betrag, 0)) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
+        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -Convert.ToDouble(gutschein.Betrag), "ID: " + gutschein.VID + " | Rest: " + FormatBetrag(If(gutschein.infinitely, gutschein.Betrag, 0)) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
         bc.updateBill(MainInstance.currentRechnung.RID, New Rechnung(MainInstance.currentRechnung.RID, l, MainInstance.currentRechnung.ClearAfterPay, MainInstance.currentRechnung.RNr, MainInstance.currentRechnung.Kunde))
 
         ' Vouchers with infinitely set keep their balance and can be redeemed again.
@@ -195,7 +195,7 @@ Class SelectVoucher
 
         ' Produkt hinzufügen
         Dim l As List(Of Produkt) = MainInstance.currentRechnung.Products
-        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -MainInstance.ZuZahlen, "ID: " + gutschein.VID + " | Rest: " + entmayonisiere(Guthaben) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
+        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -MainInstance.ZuZahlen, "ID: " + gutschein.VID + " | Rest: " + FormatBetrag(Guthaben) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
         bc.updateBill(MainInstance.currentRechnung.RID, New Rechnung(MainInstance.currentRechnung.RID, l, MainInstance.currentRechnung.ClearAfterPay, MainInstance.currentRechnung.RNr, MainInstance.currentRechnung.Kunde))
 
         'update Bill

@@ -55,8 +55,8 @@ Public Class Statistik
     Private Sub Aktualisiere()
         ListView_Stat.Items.Refresh()
         Dim sichtbar As List(Of VerkauftesProdukt) = verkauf.Where(AddressOf IstSichtbar).ToList
-        TextBlock_Summe.Text = "Verkäufe: " & sichtbar.Count & "   |   Umsatz: " & entmayonisiere(Umsatz(sichtbar)) & " " & My.Settings.Waehrung &
-            "   |   Reingewinn: " & entmayonisiere(Reingewinn(sichtbar)) & " " & My.Settings.Waehrung
+        TextBlock_Summe.Text = "Verkäufe: " & sichtbar.Count & "   |   Umsatz: " & FormatBetrag(Umsatz(sichtbar)) & " " & My.Settings.Waehrung &
+            "   |   Reingewinn: " & FormatBetrag(Reingewinn(sichtbar)) & " " & My.Settings.Waehrung
     End Sub
 
     ''' <summary>Fills the filters with the users, products and payment methods sold; a choice still there stays.</summary>

@@ -14,10 +14,10 @@ Public Class Tagesabschluss
 
         Dim summen As Double() = Tageseinnahmen(Verkaufslist, heute, stand)
         TextBlock_Datum.Text = "Tageseinnahmen vom " & heute
-        TextBlock_Bar.Text = entmayonisiere(summen(0)) & " " & My.Settings.Waehrung
-        TextBlock_Unbar.Text = entmayonisiere(summen(1)) & " " & My.Settings.Waehrung
-        TextBlock_Online.Text = entmayonisiere(summen(2)) & " " & My.Settings.Waehrung
-        TextBlock_Gesamt.Text = entmayonisiere(summen.Sum) & " " & My.Settings.Waehrung
+        TextBlock_Bar.Text = FormatBetrag(summen(0)) & " " & My.Settings.Waehrung
+        TextBlock_Unbar.Text = FormatBetrag(summen(1)) & " " & My.Settings.Waehrung
+        TextBlock_Online.Text = FormatBetrag(summen(2)) & " " & My.Settings.Waehrung
+        TextBlock_Gesamt.Text = FormatBetrag(summen.Sum) & " " & My.Settings.Waehrung
 
         My.Computer.FileSystem.WriteAllText(datei, SaveList(AbschlussStand(Verkaufslist, heute)), False)
     End Sub

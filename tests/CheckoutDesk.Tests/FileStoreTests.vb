@@ -210,7 +210,7 @@ Public Class FileStoreTests
         r.Products(1).Erledigt = True
         Assert.False(ExistsUnerledigtProductOnBill("0001", r) Or ExistsProductOnBill("0002", r))
         Dim n As Double
-        Assert.True(Double.TryParse(entmayonisiere(1234.5 + 0.01), n) AndAlso GlobalModule.IsNumeric(entmayonisiere(-0.1)))
-        Assert.Equal({"1234,51", "3", "2"}, {entmayonisiere(n), CStr(Aufrunden(11 / 5, 0)), CStr(Aufrunden(10 / 5, 0))})
+        Assert.True(Double.TryParse(FormatBetrag(1234.5 + 0.01), n) AndAlso GlobalModule.IsNumeric(FormatBetrag(-0.1)))
+        Assert.Equal({"1234,51", "3", "2"}, {FormatBetrag(n), CStr(Aufrunden(11 / 5, 0)), CStr(Aufrunden(10 / 5, 0))})
     End Sub
 End Class
