@@ -22,12 +22,12 @@ Public Class Game_BallBreaker
     ''' Space restarts at any time, even during a game. A mouse click restarts only while the game
     ''' is stopped.
     ''' </summary>
-    Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Game_BallBreaker_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Space Then
             StartNew()
         End If
     End Sub
-    Private Sub Form1_MouseMove(sender As Object, e As MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub Game_BallBreaker_MouseMove(sender As Object, e As MouseEventArgs) Handles MyBase.MouseMove
 
     End Sub
 
@@ -54,12 +54,12 @@ Public Class Game_BallBreaker
             End If
         Next
     End Sub
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Game_BallBreaker_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text &= " Ver. CDint 1.7.0.0 | © Jonas Keller"
         canvas_size = Me.PictureBoxGameCanvas.Size
     End Sub
 
-    Private Sub Game_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+    Private Sub Game_BallBreaker_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
         canvas_size = Me.PictureBoxGameCanvas.Size
         PictureBoxGameCanvas.Refresh()
     End Sub

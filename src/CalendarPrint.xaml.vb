@@ -65,7 +65,7 @@ Public Class CalendarPrint
     ''' Each page takes the rows after those of the earlier pages, until the next would pass the
     ''' bottom margin; then another page is asked for.
     ''' </summary>
-    Private Sub statdoc_PrintPage(sender As Object, e As PrintPageEventArgs) Handles caldoc.PrintPage
+    Private Sub caldoc_PrintPage(sender As Object, e As PrintPageEventArgs) Handles caldoc.PrintPage
 
         ' Title at 20, column headings at 50, first row at 70, then 20 per row. Columns start at
         ' 20, 300 and 600.

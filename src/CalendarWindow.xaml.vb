@@ -3,7 +3,7 @@ Public Class CalendarWindow
     Private Sub CalendarWindow_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         window_closed = True
     End Sub
-    Private Sub Window1_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+    Private Sub CalendarWindow_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         SetAppointments()
     End Sub
 
@@ -46,7 +46,7 @@ Public Class CalendarWindow
         SetAppointments()
 
     End Sub
-    Private Sub AppointmentChanged_event(ByVal Appointment_Id As Integer, ByVal OldDayOfMonth As Integer, ByVal NewDayOfMOnth As Integer) Handles AptCalendar.AppointmentMoved
+    Private Sub AppointmentMoved_event(ByVal Appointment_Id As Integer, ByVal OldDayOfMonth As Integer, ByVal NewDayOfMonth As Integer) Handles AptCalendar.AppointmentMoved
 
     End Sub
     Private Sub DisplayMonthChanged(ByVal e As MonthChangedEventArgs) Handles AptCalendar.DisplayMonthChanged

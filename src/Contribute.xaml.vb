@@ -1,7 +1,7 @@
 Public Class Contribute
 
 
-    Private Sub Button2_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_Feedback.Click
+    Private Sub Button_Feedback_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_Feedback.Click
         Dim dlg As New Feedback
         dlg.Owner = Me
         dlg.Show()

@@ -393,7 +393,7 @@ Public Class Database_Customer
         AktualisiereAnzahl()
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
+    Private Sub TextBox_SearchKeyword_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
         Suche(TextBox_SearchKeyword.Text)
     End Sub
 

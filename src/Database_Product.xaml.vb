@@ -152,7 +152,7 @@ Public Class Database_Product
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles btn_add.Click
+    Private Sub btn_add_Click(sender As Object, e As RoutedEventArgs) Handles btn_add.Click
 
         If txt_id.Text = "" Then
             MessageBox.Show("Bitte geben Sie eine Produkt-ID ein.", "Produkt konnte nicht hinzugefügt werden", MessageBoxButton.OK, MessageBoxImage.Error)
@@ -203,7 +203,7 @@ Public Class Database_Product
     End Sub
 
 
-    Private Sub Button2_Click(sender As Object, e As RoutedEventArgs) Handles Button_SearchPictureAdd.Click
+    Private Sub Button_SearchPictureAdd_Click(sender As Object, e As RoutedEventArgs) Handles Button_SearchPictureAdd.Click
         Dim OpenFileDialog As New Forms.OpenFileDialog
         OpenFileDialog.Filter = "Bilddateien|*.jpg;*.png;*.gif"
         If OpenFileDialog.ShowDialog() = Forms.DialogResult.OK Then
@@ -218,7 +218,7 @@ Public Class Database_Product
         End If
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As RoutedEventArgs) Handles Button_SearchPictureEdit.Click
+    Private Sub Button_SearchPictureEdit_Click(sender As Object, e As RoutedEventArgs) Handles Button_SearchPictureEdit.Click
         Dim OpenFileDialog As New Forms.OpenFileDialog
         OpenFileDialog.Filter = "Bilddateien|*.jpg;*.png;*.gif"
         If OpenFileDialog.ShowDialog() = Forms.DialogResult.OK Then
@@ -233,7 +233,7 @@ Public Class Database_Product
         End If
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As RoutedEventArgs) Handles btn_getnextid.Click
+    Private Sub btn_getnextid_Click(sender As Object, e As RoutedEventArgs) Handles btn_getnextid.Click
         txt_id.Text = GetNextID()
     End Sub
 
@@ -384,7 +384,7 @@ Public Class Database_Product
     End Sub
 
 
-    Private Sub TextBox1_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
+    Private Sub TextBox_SearchKeyword_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
         Suche(TextBox_SearchKeyword.Text)
     End Sub
 

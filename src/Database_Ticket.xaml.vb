@@ -219,7 +219,7 @@ Public Class Database_Ticket
         Return
     End Sub
 
-    Private Sub KundenLöschen_Click(sender As Object, e As RoutedEventArgs) Handles TicketLöschen.Click
+    Private Sub TicketLöschen_Click(sender As Object, e As RoutedEventArgs) Handles TicketLöschen.Click
 
         If ListViewTicketDatabase.SelectedItems.Count = 0 Then
             MessageBox.Show("Bitte markieren Sie mindestens 1 Element, um es zu löschen.", "Kein Element markiert", MessageBoxButton.OK, MessageBoxImage.Exclamation)
@@ -237,7 +237,7 @@ Public Class Database_Ticket
 
     End Sub
 
-    Private Sub KundenBearbeiten_Click(sender As Object, e As RoutedEventArgs) Handles TicketBearbeiten.Click
+    Private Sub TicketBearbeiten_Click(sender As Object, e As RoutedEventArgs) Handles TicketBearbeiten.Click
 
         If ListViewTicketDatabase.SelectedItems.Count = 1 Then
             ' Index 3 is the Bearbeiten tab, the fourth TabItem.
@@ -364,7 +364,7 @@ Public Class Database_Ticket
 
     End Sub
 
-    Private Sub TextBox1_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
+    Private Sub TextBox_SearchKeyword_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
         Suche(TextBox_SearchKeyword.Text)
     End Sub
 
@@ -381,7 +381,7 @@ Public Class Database_Ticket
         Return
     End Sub
 
-    Private Sub KundenLöschenSearch_Click(sender As Object, e As RoutedEventArgs) Handles TicketLöschenSearch.Click
+    Private Sub TicketLöschenSearch_Click(sender As Object, e As RoutedEventArgs) Handles TicketLöschenSearch.Click
 
         If Me.ListViewTicketDatabaseSearch.SelectedItems.Count = 0 Then
             MessageBox.Show("Bitte markieren Sie mindestens 1 Element, um es zu löschen.", "Kein Element markiert", MessageBoxButton.OK, MessageBoxImage.Exclamation)
@@ -397,7 +397,7 @@ Public Class Database_Ticket
 
     End Sub
 
-    Private Sub KundenBearbeitenSearch_Click(sender As Object, e As RoutedEventArgs) Handles TicketBearbeitenSearch.Click
+    Private Sub TicketBearbeitenSearch_Click(sender As Object, e As RoutedEventArgs) Handles TicketBearbeitenSearch.Click
 
         If Me.ListViewTicketDatabaseSearch.SelectedItems.Count = 1 Then
             TabControl1.SelectedIndex = 3

@@ -225,7 +225,7 @@ Partial Public Class Database_Voucher
         TextBlock_InfoSearch.Text = "Gutscheine: " & SearchResult.Count.ToString
         ListViewVoucherDatabaseSearch.Items.Refresh()
     End Sub
-    Private Sub TextBox1_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
+    Private Sub TextBox_SearchKeyword_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
         Suche(TextBox_SearchKeyword.Text)
     End Sub
 

@@ -52,7 +52,7 @@ Partial Public Class Einstellungen
     ''' <summary>
     ''' The transparent rectangle over the window's lower edge moves the window, which has no frame.
     ''' </summary>
-    Private Sub ManipulationBoundaryFeedback_MouseDown(sender As Object, e As MouseButtonEventArgs)
+    Private Sub rect_mouse_down_MouseDown(sender As Object, e As MouseButtonEventArgs)
         If e.ChangedButton = MouseButton.Left Then DragMove()
     End Sub
 

@@ -311,7 +311,7 @@ Partial Public Class Einstellungen
     ''' Hide keeps this window object alive. window_closed is set only by a real Close, so saving
     ''' with OK does not set it.
     ''' </summary>
-    Private Sub Button12_Click(sender As Object, e As RoutedEventArgs) Handles button_OK.Click
+    Private Sub button_OK_Click(sender As Object, e As RoutedEventArgs) Handles button_OK.Click
         SaveSettings()
         Me.Hide()
     End Sub

@@ -29,7 +29,7 @@ Public Class Game_MrWormLite
         applepos = New Vector2(rnd.Next(canvas_size.Width - 50) + 10, rnd.Next(canvas_size.Height - 60) + 10)
     End Sub
 
-    Private Sub MrWormLiteMain_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Game_MrWormLite_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.A Or e.KeyCode = Keys.Left Then
             a_down = True
         ElseIf e.KeyCode = Keys.D Or e.KeyCode = Keys.Right Then
@@ -38,7 +38,7 @@ Public Class Game_MrWormLite
 
     End Sub
 
-    Private Sub MrWormLiteMain_KeyUp(sender As Object, e As Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub Game_MrWormLite_KeyUp(sender As Object, e As Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         If e.KeyCode = Keys.A Or e.KeyCode = Keys.Left Then
             a_down = False
         ElseIf e.KeyCode = Keys.D Or e.KeyCode = Keys.Right Then
@@ -84,13 +84,13 @@ Public Class Game_MrWormLite
         Return New Vector2(vect.Position_X * (1 / ((vect.Position_X ^ 2 + vect.Position_Y ^ 2) ^ 0.5)), vect.Position_Y * (1 / ((vect.Position_X ^ 2 + vect.Position_Y ^ 2) ^ 0.5)))
     End Function
 
-    Private Sub MrWormLiteMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Game_MrWormLite_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Text = "MrWormLite Ver. CDint 1.6.0.0 | © Pririlor Qualavan"
         canvas_size = PictureBoxGameCanvas.Size
     End Sub
 
 
-    Private Sub MrWormLiteMain_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
+    Private Sub Game_MrWormLite_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
         canvas_size = PictureBoxGameCanvas.Size
         PictureBoxGameCanvas.Refresh()
     End Sub

@@ -357,7 +357,7 @@ Public Class Kundenbestellung
 
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_Bezahlen.Click
+    Private Sub Button_Bezahlen_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_Bezahlen.Click
         Dim bc As New BillControl(GlobalDbConnection)
         Dim Rechnung As Rechnung = bc.getBill(ComboBox_Rechnungen.Text)
         If Not Rechnung Is Nothing Then

@@ -102,7 +102,7 @@ Public Class LogIn
     End Sub
 
 
-    Private Sub Button1_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_LogIn.Click
+    Private Sub Button_LogIn_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_LogIn.Click
         UeberpruefeZugangsdaten()
     End Sub
 
@@ -193,7 +193,7 @@ Public Class LogIn
         End Try
     End Sub
 
-    Private Sub Button3_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_ScreenOff.Click
+    Private Sub Button_ScreenOff_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_ScreenOff.Click
         TurnMonitorOff.MonitorAusschalten()
     End Sub
 

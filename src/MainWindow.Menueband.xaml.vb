@@ -609,7 +609,7 @@ Partial Public Class MainWindow
 #End Region
 
 #Region "[Einstellungen] "
-    Private Sub buttonEinstellungenAllgemein_Click(sender As Object, e As RoutedEventArgs) Handles buttonEinstellungen.Click, buttonBezahlenBonConfigPrinter.Click, buttonKMSett.Click, buttonKBSett.Click, buttonRUSett.Click
+    Private Sub buttonEinstellungen_Click(sender As Object, e As RoutedEventArgs) Handles buttonEinstellungen.Click, buttonBezahlenBonConfigPrinter.Click, buttonKMSett.Click, buttonKBSett.Click, buttonRUSett.Click
         If sett Is Nothing OrElse sett.window_closed Then
             sett = New Einstellungen(GlobalDbConnection)
             sett.Owner = Me

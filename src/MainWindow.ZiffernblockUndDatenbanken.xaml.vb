@@ -214,7 +214,7 @@ Partial Public Class MainWindow
         ButtonMore.ContextMenu.IsOpen = True
     End Sub
 
-    Private Sub Button11_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancel.Click
+    Private Sub ButtonCancel_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancel.Click
         If ziffernblock_mode = 1 Then
             Me.TextBox_Eingabe.Text = ""
         ElseIf ziffernblock_mode = 2 Then
@@ -226,7 +226,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub Button10_Click(sender As Object, e As RoutedEventArgs) Handles ButtonOK.Click
+    Private Sub ButtonOK_Click(sender As Object, e As RoutedEventArgs) Handles ButtonOK.Click
         If ziffernblock_mode = 1 Then
             Einkaufen(TextBox_Eingabe.Text)
             ' The entry is reset right after the purchase so the next product ID starts from an

@@ -105,7 +105,7 @@ Public Class Sammelrechnungen
     ''' Adding and opening need exactly one selected invoice, and the click handlers check this
     ''' again.
     ''' </summary>
-    Private Sub ListView1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ListView_CollectBills.SelectionChanged
+    Private Sub ListView_CollectBills_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ListView_CollectBills.SelectionChanged
         If Me.ListView_CollectBills.SelectedItems.Count = 1 Then
             Button1.IsEnabled = True
         Else
@@ -200,7 +200,7 @@ Public Class SammelrechnungenView
         End If
     End Sub
 
-    Private Sub ListView1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ListView_CollectBills.SelectionChanged
+    Private Sub ListView_CollectBills_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ListView_CollectBills.SelectionChanged
         If Me.ListView_CollectBills.SelectedItems.Count = 1 Then
             Button1.IsEnabled = True
         Else

@@ -30,7 +30,7 @@ Partial Public Class SelectCopyItems
         Next
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button_Copy.Click
+    Private Sub Button_Copy_Click(sender As Object, e As RoutedEventArgs) Handles Button_Copy.Click
         If RadioButton_New.IsChecked Then
             If Not TextBox_New.Text = "" Then
                 ' The name is the key looked up by getBill, so an existing name is rejected
@@ -77,7 +77,7 @@ Partial Public Class SelectCopyItems
         End If
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As RoutedEventArgs) Handles Button_Move.Click
+    Private Sub Button_Move_Click(sender As Object, e As RoutedEventArgs) Handles Button_Move.Click
         If RadioButton_New.IsChecked Then
             If Not TextBox_New.Text = "" Then
                 If bc.getBill(TextBox_New.Text) Is Nothing Then

@@ -70,7 +70,7 @@ Class SelectCustomer
         ListViewCustomerDatabase.Items.Refresh()
     End Sub
 
-    Private Sub TextBox1_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles TextBox_SearchKeyword.KeyDown
+    Private Sub TextBox_SearchKeyword_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles TextBox_SearchKeyword.KeyDown
         If e.Key = Key.Enter Then
             ' Enter takes the customer returned for the typed text directly. If none is found, the
             ' text is selected for retyping.
@@ -85,7 +85,7 @@ Class SelectCustomer
         End If
     End Sub
 
-    Private Sub TextBox1_TextChanged(sender As Object, e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
+    Private Sub TextBox_SearchKeyword_TextChanged(sender As Object, e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
         Suche(TextBox_SearchKeyword.Text)
     End Sub
 

@@ -53,7 +53,7 @@ Class SelectVoucher
         ListViewVoucherDatabase.Items.Refresh()
     End Sub
 
-    Private Sub TextBox1_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles TextBox_SearchKeyword.KeyDown
+    Private Sub TextBox_SearchKeyword_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles TextBox_SearchKeyword.KeyDown
         If e.Key = Key.Enter Then
             ' Enter skips the list and redeems the voucher returned for the typed text. If none is
             ' found, the text is selected so the next keystroke replaces it.
@@ -66,7 +66,7 @@ Class SelectVoucher
         End If
     End Sub
 
-    Private Sub TextBox1_TextChanged(sender As Object, e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
+    Private Sub TextBox_SearchKeyword_TextChanged(sender As Object, e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_SearchKeyword.TextChanged
         Suche(TextBox_SearchKeyword.Text)
     End Sub
 
@@ -208,13 +208,13 @@ Class SelectVoucher
         Me.Close()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_OK.Click
+    Private Sub Button_OK_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_OK.Click
         If ListViewVoucherDatabase.SelectedItems.Count = 1 Then
             Execute(SearchResult(ListViewVoucherDatabase.SelectedIndex))
         End If
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_Cancel.Click
+    Private Sub Button_Cancel_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles Button_Cancel.Click
         DialogResult = False
         Me.Close()
     End Sub

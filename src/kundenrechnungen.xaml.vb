@@ -18,7 +18,7 @@ Public Class KundenRechnungen
         InitializeComponent()
         GlobalDbConnection = DbConnection
     End Sub
-    Private Sub ListView1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ListView_Rechnungen.MouseDoubleClick
+    Private Sub ListView_Rechnungen_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ListView_Rechnungen.MouseDoubleClick
         If ListView_Rechnungen.SelectedItems.Count = 1 Then
             ' "temp" is the ItemsSource, so SelectedIndex addresses it directly. A missing file
             ' makes the double-click do nothing.
