@@ -143,11 +143,11 @@ Partial Public Class Einstellungen
     End Function
 
     Private Sub buttonPrintPreview_Bon_Click(sender As Object, e As RoutedEventArgs) Handles buttonPrintPreview_Bon.Click
-        Call New PrintBill(Beispielrechnung(), Nothing, 6.2, "", PrintBill.BillType.Rechnung, 0, Date.Now, PrintBill.ForcePrintType.UseDefaults).ShowPreview()
+        Call New PrintBill(Beispielrechnung(), Nothing, 6.2, "", PrintBill.BillType.Rechnung, MainWindow.Bezahlmethode.Bar, Date.Now, PrintBill.ForcePrintType.UseDefaults).ShowPreview()
     End Sub
 
     Private Sub buttonPrintPreview_Kitchen_Click(sender As Object, e As RoutedEventArgs) Handles buttonPrintPreview_Kitchen.Click
-        Call New PrintBill(Beispielrechnung(), Nothing, 0, "", PrintBill.BillType.Kuechenbon, 0, Date.Now, PrintBill.ForcePrintType.UseDefaults).ShowPreview()
+        Call New PrintBill(Beispielrechnung(), Nothing, 0, "", PrintBill.BillType.Kuechenbon, MainWindow.Bezahlmethode.Bar, Date.Now, PrintBill.ForcePrintType.UseDefaults).ShowPreview()
     End Sub
 
     Private Sub buttonPrintPreview_Voucher_Click(sender As Object, e As RoutedEventArgs) Handles buttonPrintPreview_Voucher.Click

@@ -23,7 +23,7 @@ Partial Public Class MainWindow
     ''' (mode 3) works the change out.
     ''' </summary>
     Private Sub txt_Gegeben_TextChanged(sender As Object, e As TextChangedEventArgs) Handles txt_Gegeben.TextChanged
-        If ziffernblock_mode = 3 Then
+        If ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
             BerechneRueckgeld()
         End If
     End Sub

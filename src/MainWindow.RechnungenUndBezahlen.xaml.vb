@@ -114,7 +114,7 @@ Partial Public Class MainWindow
     ''' dabei zu einer offenen Rechnung.
     ''' </summary>
     Public Sub RechnungWechseln(ByVal r As Rechnung)
-        If ziffernblock_mode = 3 Then
+        If ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
             BezahlenAbbruch()
         End If
         If bc.getBill(r.RID) Is Nothing Then
@@ -132,7 +132,7 @@ Partial Public Class MainWindow
         ' The customer discount belongs to the bill, so the flag follows its lines.
         AutoRabDone = r.Products.Exists(Function(p) p.ID = "KUNDENRABATT")
 
-        ziffernblock_mode = 1
+        ziffernblock_mode = Ziffernblock_Modus.Einkaufen
         SetDisabledForRechnungsAuswahl(True)
         TabItemRechnung.IsSelected = True
         ListViewRechnungen.ItemsSource = bc.getBills("")
@@ -144,7 +144,7 @@ Partial Public Class MainWindow
     ''' Zeigt die Liste der offenen Rechnungen; der Ziffernblock ist aus, bis eine gewählt ist.
     ''' </summary>
     Private Sub ZeigeRechnungsAuswahl()
-        ziffernblock_mode = 2
+        ziffernblock_mode = Ziffernblock_Modus.RechnungWechseln
         SetDisabledForRechnungsAuswahl(False)
         ListViewRechnungen.ItemsSource = bc.getBills("")
         ListViewRechnungen.Items.Refresh()
@@ -293,7 +293,7 @@ Partial Public Class MainWindow
             bc.updateBill(currentRechnung.RID, currentRechnung)
         End If
 
-        ziffernblock_mode = 3
+        ziffernblock_mode = Ziffernblock_Modus.TischVerbinden
         ' The keypad types the amount given, so it is enabled even when the bill list was open.
         SetDisabledForRechnungsAuswahl(True)
         SetDisabledForBezahlvorgang(False)
@@ -379,7 +379,7 @@ Partial Public Class MainWindow
     ''' Verlässt den Bezahlvorgang ohne zu buchen. Der Kunde des Lieferscheines gilt nur für diesen.
     ''' </summary>
     Public Sub BezahlenAbbruch() Handles buttonRAbbruch.Click
-        ziffernblock_mode = 1
+        ziffernblock_mode = Ziffernblock_Modus.Einkaufen
         currentLieferscheinCustomer = Nothing
         SetDisabledForBezahlvorgang(True)
         BezahlenContextGroup.Visibility = Visibility.Collapsed

@@ -423,7 +423,7 @@ Partial Public Class MainWindow
             ListViewRechnungen.ItemsSource = bills
             AktualisiereRechnungsuebersicht()
         End If
-        If ziffernblock_mode = 1 AndAlso IsActive Then
+        If ziffernblock_mode = Ziffernblock_Modus.Einkaufen AndAlso IsActive Then
             Dim r As Rechnung = bills.Find(Function(b) b.RID = currentRechnung.RID)
             If r IsNot Nothing AndAlso RechnungsStand(r) <> RechnungsStand(currentRechnung) Then RechnungWechseln(r)
         End If

@@ -414,8 +414,8 @@ Partial Public Class MainWindow
         If e.Key = Key.F1 Then
             OpenHandbuch()
         ElseIf e.Key = Key.F2 Then
-            ' F2 to F4 do nothing in TischVerbinden mode, so bill items cannot be deleted while
-            ' tables are being joined.
+            ' F2 to F4 do nothing in TischVerbinden mode (the payment), so bill items cannot be
+            ' deleted while the bill is being paid.
             If Not (ziffernblock_mode = Ziffernblock_Modus.TischVerbinden) Then
                 LoescheLetztesProdukt()
             End If

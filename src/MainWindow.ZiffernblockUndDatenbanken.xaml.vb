@@ -150,7 +150,7 @@ Partial Public Class MainWindow
             ' During payment (mode 3) the payment view is set up again with Bezahlen(False), so it
             ' no longer counts the customer discounts. The amount due and the change are then
             ' worked out again from the new price.
-            If ziffernblock_mode = 3 Then
+            If ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
                 Bezahlen(False)
             End If
             ZuZahlen = GetCurrentPrice()
@@ -188,7 +188,7 @@ Partial Public Class MainWindow
 
     Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click, ButtonKomma.Click, Button9.Click, Button8.Click, Button7.Click, Button6.Click, Button4.Click, Button5.Click, Button3.Click, Button2.Click, Button0.Click
         'definiert
-        If ziffernblock_mode = 1 Then
+        If ziffernblock_mode = Ziffernblock_Modus.Einkaufen Then
             Dim btn As New Button()
             btn = sender
             ' SelectedText replaces the current selection. After Cancel has selected the "0", the
@@ -199,9 +199,9 @@ Partial Public Class MainWindow
             ' Adding 1 puts the caret behind it, which only works because each button's content is
             ' a single character.
             TextBox_Eingabe.Select(TextBox_Eingabe.SelectionStart + 1, 0)
-        ElseIf ziffernblock_mode = 2 Then
+        ElseIf ziffernblock_mode = Ziffernblock_Modus.RechnungWechseln Then
             'nix
-        ElseIf ziffernblock_mode = 3 Then
+        ElseIf ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
             Dim btn As New Button()
             btn = sender
             Me.txt_Gegeben.SelectedText = btn.Content.ToString
@@ -215,11 +215,11 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub ButtonCancel_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancel.Click
-        If ziffernblock_mode = 1 Then
+        If ziffernblock_mode = Ziffernblock_Modus.Einkaufen Then
             Me.TextBox_Eingabe.Text = ""
-        ElseIf ziffernblock_mode = 2 Then
+        ElseIf ziffernblock_mode = Ziffernblock_Modus.RechnungWechseln Then
             'nix
-        ElseIf ziffernblock_mode = 3 Then
+        ElseIf ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
             ' "0" is left selected so that the next keypad press replaces it.
             Me.txt_Gegeben.Text = "0"
             Me.txt_Gegeben.SelectAll()
@@ -227,18 +227,18 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub ButtonOK_Click(sender As Object, e As RoutedEventArgs) Handles ButtonOK.Click
-        If ziffernblock_mode = 1 Then
+        If ziffernblock_mode = Ziffernblock_Modus.Einkaufen Then
             Einkaufen(TextBox_Eingabe.Text)
             ' The entry is reset right after the purchase so the next product ID starts from an
             ' empty field.
             Reset(False)
-        ElseIf ziffernblock_mode = 2 Then
+        ElseIf ziffernblock_mode = Ziffernblock_Modus.RechnungWechseln Then
             If ListViewRechnungen.SelectedItems.Count = 1 Then
                 ' The bill is looked up again by RID in BillControl instead of using the list item
                 ' object.
                 RechnungWechseln(bc.getBill(CType(ListViewRechnungen.SelectedItem, Rechnung).RID))
             End If
-        ElseIf ziffernblock_mode = 3 Then
+        ElseIf ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
             BezahlenFertig()
         End If
     End Sub

@@ -10,7 +10,7 @@ Partial Public Class MainWindow
 
     Public WithEvents currentRechnung As Rechnung
     Public newAddedProducts As New List(Of Produkt)
-    Private ziffernblock_mode As Integer = 1
+    Private ziffernblock_mode As Integer = Ziffernblock_Modus.Einkaufen
     Private WithEvents focuser, focuser2 As New Windows.Forms.Timer
     Private WithEvents timer_refreshbills_from_server As New Windows.Forms.Timer
     Public WithEvents clock As New Windows.Forms.Timer

@@ -71,7 +71,7 @@ Public Class OldBillControl
         End If
         Return sales.FindAll(Function(v) (dates Is Nothing OrElse dates.Count = 0 OrElse dates.Contains(v.Datum)) AndAlso
                                          (benutzer = "" OrElse v.Benutzer = benutzer) AndAlso
-                                         (method = 3 OrElse v.method = Zahlungsart(method)) AndAlso
+                                         (method = MainWindow.Bezahlmethode.Uknown OrElse v.method = Zahlungsart(method)) AndAlso
                                          (station = "" OrElse v.Station = station))
     End Function
 End Class
