@@ -53,8 +53,7 @@ Public Class AdvancedInputBox
     Dim big_font As Boolean = True
 
     Private Sub Buttons_Click(sender As Object, e As RoutedEventArgs) Handles Button3.Click, Button47.Click, Button44.Click, Button45.Click, Button46.Click, Button48.Click, Button4.Click, Button49.Click, Button43.Click, Button40.Click, Button41.Click, Button42.Click, Button36.Click, Button37.Click, Button38.Click, Button33.Click, Button34.Click, Button35.Click, Button32.Click, Button5.Click, Button50.Click, Button51.Click, Button52.Click, Button53.Click, Button6.Click, Button7.Click, Button8.Click, Button9.Click, Button11.Click, Button12.Click, Button13.Click, Button14.Click, Button16.Click, Button17.Click, Button18.Click, Button19.Click, Button10.Click, Button20.Click, Button21.Click, Button22.Click, Button23.Click, Button15.Click, Button24.Click, Button25.Click, Button26.Click, Button27.Click, Button39.Click, Button28.Click, Button29.Click, Button30.Click, Button31.Click
-        Dim b As New Button
-        b = sender
+        Dim b As Button = sender
         If big_font Then
             Me.TextBox_Eingabe.SelectedText = b.Content.ToString.ToUpper
         Else

@@ -223,8 +223,7 @@ Public Class Game_BallBreaker
                 Dim sub_color As Color = SubtractColor(rball.color, 0.6)
                 Dim x = GenerateRandomRichtungsKoordinate()
                 Dim y = GenerateRandomRichtungsKoordinate()
-                Dim n = New Ball_Splitter(rball.x, rball.y, sub_color, x, y, rnd.Next(40, 65))
-                ball_splitter.Add(n)
+                ball_splitter.Add(New Ball_Splitter(rball.x, rball.y, sub_color, x, y, rnd.Next(40, 65)))
             Next
             balls.Remove(rball)
         Next
@@ -281,8 +280,7 @@ Public Class Game_BallBreaker
                 ' subtracting 30 never goes below 0, where Color.FromArgb would throw. Alpha 0
                 ' fades the ball's rim to transparent.
                 Dim endColor As Color = Color.FromArgb(0, ball.color.R - subtract, ball.color.G - subtract, ball.color.B - subtract)
-                Dim colors As Color() = {endColor}
-                pthGrBrush.SurroundColors = colors
+                pthGrBrush.SurroundColors = {endColor}
 
                 e.Graphics.FillPath(pthGrBrush, circlePath)
                 pthGrBrush.Dispose()

@@ -40,9 +40,8 @@ Public Class CalendarPrint
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Button2.Click
         Dim p As New Windows.Forms.PrintDialog
-        Dim res As Windows.Forms.DialogResult = p.ShowDialog
 
-        If res = Windows.Forms.DialogResult.OK Then
+        If p.ShowDialog = Windows.Forms.DialogResult.OK Then
             'Get the User's chosen Print Settings
             caldoc.PrinterSettings = p.PrinterSettings
 
@@ -114,9 +113,8 @@ Public Class CalendarPrint
         If pp.ShowDialog = True Then
             ' Display the dialog. This returns DialogResult.OK when the user selects a printer.
             Dim p As New Windows.Forms.PrintDialog
-            Dim res As Windows.Forms.DialogResult = p.ShowDialog
 
-            If res = Windows.Forms.DialogResult.OK Then
+            If p.ShowDialog = Windows.Forms.DialogResult.OK Then
                 'Get the User's chosen Print Settings
                 caldoc.PrinterSettings = p.PrinterSettings
 

@@ -25,7 +25,7 @@ Public Class Lieferung
         If Double.TryParse(p.Lager, lager) Then
             ' An empty amount makes the sum Nothing and the result shows as blank; stock 12 plus
             ' amount 5 shows "17".
-            TextBlock_Info.Text = "Lager aktuell: " & lager.ToString & "; Lager nachher: " & (lager + CType(DUD_Amount.Value, Double?)).ToString
+            TextBlock_Info.Text = "Lager aktuell: " & lager.ToString & "; Lager nachher: " & (lager + DUD_Amount.Value).ToString
         Else
             TextBlock_Info.Text = "Produktbestand unendlich!"
         End If

@@ -54,14 +54,12 @@ Public Class Database_Customer
             ' Extending the frame only takes effect with composition on, so the call is skipped
             ' otherwise.
             If b Then
-                Dim wih As WindowInteropHelper = New WindowInteropHelper(Me)
-                Dim h As IntPtr = wih.Handle
+                Dim h As IntPtr = New WindowInteropHelper(Me).Handle
                 If h <> IntPtr.Zero Then
                     ' Both the WPF background and the HwndSource's composition background must be
                     ' transparent, otherwise the client area is painted over the glass.
                     Background = Brushes.Transparent
-                    Dim s As HwndSource = HwndSource.FromHwnd(h)
-                    s.CompositionTarget.BackgroundColor = Colors.Transparent
+                    HwndSource.FromHwnd(h).CompositionTarget.BackgroundColor = Colors.Transparent
                     ' A margin of -1 on every side asks DWM to extend the frame across the entire
                     ' client area.
                     Dim m As Margins = New Margins(New Thickness(-1))

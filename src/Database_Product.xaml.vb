@@ -1035,7 +1035,7 @@ Public Class Database_Product
         If up = True Then
 
             Dim q = From word In InputDB
-                    Order By Convert.ToDouble(word.Preis)
+                    Order By word.Preis
                     Select word
 
 
@@ -1050,7 +1050,7 @@ Public Class Database_Product
             Next
         Else
             Dim q = From word In InputDB
-                    Order By Convert.ToDouble(word.Preis) Descending
+                    Order By word.Preis Descending
                     Select word
 
 
@@ -1075,7 +1075,7 @@ Public Class Database_Product
         If up = True Then
 
             Dim q = From word In InputDB
-                    Order By Convert.ToDouble(word.EKPreis)
+                    Order By word.EKPreis
                     Select word
 
 
@@ -1090,7 +1090,7 @@ Public Class Database_Product
             Next
         Else
             Dim q = From word In InputDB
-                    Order By Convert.ToDouble(word.EKPreis) Descending
+                    Order By word.EKPreis Descending
                     Select word
 
 

@@ -271,8 +271,7 @@ Partial Public Class Database_Voucher
             Exit Sub
         End If
         'Eintrag ersetzen
-        Dim item As New Gutschein(cb_id.Text, CDbl(txt_betrag2.Text), cb_vonKunde2.Text, cb_fuerKunde2.Text, TextBox_Ausgestellt2.Text, TextBox_Eingelöst2.Text, CheckBox_Massengutschein2.IsChecked)
-        If vc.updateVoucher(cb_id.Text, item) = True Then
+        If vc.updateVoucher(cb_id.Text, New Gutschein(cb_id.Text, CDbl(txt_betrag2.Text), cb_vonKunde2.Text, cb_fuerKunde2.Text, TextBox_Ausgestellt2.Text, TextBox_Eingelöst2.Text, CheckBox_Massengutschein2.IsChecked)) = True Then
             RefreshData()
         End If
     End Sub
@@ -472,7 +471,7 @@ Partial Public Class Database_Voucher
     Private Sub CM_RemoveZeros_Click(sender As Object, e As RoutedEventArgs) Handles CM_RemoveZeros.Click
         Dim toremove As New List(Of Gutschein)
         For Each Gutschein In db
-            If Convert.ToDouble(Gutschein.Betrag) = 0 Then
+            If Gutschein.Betrag = 0 Then
                 toremove.Add(Gutschein)
             End If
         Next
@@ -771,7 +770,7 @@ Partial Public Class Database_Voucher
         Dim temp As New List(Of Gutschein)
         If up = True Then
             Dim sortedQuery = From word In InputDB
-                  Order By Convert.ToDouble(word.Betrag)
+                  Order By word.Betrag
                   Select word
             For Each item In sortedQuery
                 temp.Add(item)
@@ -782,7 +781,7 @@ Partial Public Class Database_Voucher
             Next
         Else
             Dim sortedQuery = From word In InputDB
-                  Order By Convert.ToDouble(word.Betrag) Descending
+                  Order By word.Betrag Descending
                   Select word
             For Each item In sortedQuery
                 temp.Add(item)

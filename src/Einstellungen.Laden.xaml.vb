@@ -26,9 +26,9 @@ Partial Public Class Einstellungen
         'General
         cb_Waehrung.Text = My.Settings.Waehrung
         CheckBox_AutoUpdate.IsChecked = My.Settings.AutoUpdate
-        UD_RNr.Value = Convert.ToInt32(My.Settings.RechnungsNr)
+        UD_RNr.Value = My.Settings.RechnungsNr
         RNrGezeigt = UD_RNr.Value
-        UD_KritPBest.Value = Convert.ToInt32(My.Settings.KritischerProduktbestand)
+        UD_KritPBest.Value = My.Settings.KritischerProduktbestand
         CheckBox_ClipboardWatching.IsChecked = My.Settings.Clipboardwatcher
         CheckBox_IntelliSense.IsChecked = My.Settings.IntelliSense
 

@@ -183,11 +183,9 @@ Partial Public Class Einstellungen
             My.Settings.KB_ShowBillMode = 2
         End If
 
-        Dim list_KB_SelectedBills As List(Of String)
         ' The list box entries are turned into strings and stored as one setting value through
         ' SaveList.
-        list_KB_SelectedBills = LoadAndSaveDatabases.ExtractStringsFromListBoxItems(ListBox_SelectedBills)
-        My.Settings.KB_SelectedBills = LoadAndSaveDatabases.SaveList(list_KB_SelectedBills)
+        My.Settings.KB_SelectedBills = LoadAndSaveDatabases.SaveList(LoadAndSaveDatabases.ExtractStringsFromListBoxItems(ListBox_SelectedBills))
 
         My.Settings.RU_Autostart = CheckBox_RU_Auto_Screen.IsChecked
         My.Settings.RU_Auto_Screen = ComboBox_RU_Screen.SelectedIndex
@@ -203,9 +201,7 @@ Partial Public Class Einstellungen
             My.Settings.RU_LockProductsMode = 2
         End If
 
-        Dim list_RU_SelectedProducts As List(Of String)
-        list_RU_SelectedProducts = LoadAndSaveDatabases.ExtractStringsFromListBoxItems(ListBox_RU_LockedProducts)
-        My.Settings.RU_LockedProducts = LoadAndSaveDatabases.SaveList(list_RU_SelectedProducts)
+        My.Settings.RU_LockedProducts = LoadAndSaveDatabases.SaveList(LoadAndSaveDatabases.ExtractStringsFromListBoxItems(ListBox_RU_LockedProducts))
 
         My.Settings.Network_DSN = TextBox_Network_DSN.Text
         My.Settings.storage_method_db = RadioButton_Network_Enable.IsChecked

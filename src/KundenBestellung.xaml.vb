@@ -24,14 +24,14 @@ Public Class Kundenbestellung
     Sub Lock(ByVal LockOrUnlock As Boolean) 'True=Lock, False=UnLock
         If LockOrUnlock = True Then
             ' The header names the next action, so it reads Entsperren while the window is locked.
-            CType(MainInstance.buttonKBLock, HeaderedItemsControl).Header = "Entsperren"
+            MainInstance.buttonKBLock.Header = "Entsperren"
             ' Index 1 is TabItem_Lock and index 0 is Main, so the tab order in the XAML must stay
             ' as it is.
             TabControl1.SelectedIndex = 1
             Label_Lock.Content = My.Settings.Kb_Lock
             islocked = True
         Else
-            CType(MainInstance.buttonKBLock, HeaderedItemsControl).Header = "Sperren"
+            MainInstance.buttonKBLock.Header = "Sperren"
             TabControl1.SelectedIndex = 0
             islocked = False
         End If
@@ -193,7 +193,7 @@ Public Class Kundenbestellung
         Dim price As Double = 0.0
         Dim amount As Integer = CurrentBestellung.Count
         For Each p In CurrentBestellung
-            price = price + Convert.ToDouble(p.Preis)
+            price = price + p.Preis
         Next
         TextBlock_Zwischensumme.Text = "Preis: " & FormatBetrag(price) & " " & My.Settings.Waehrung
         TextBlock_Produktzahl.Text = "Produkte: " & amount.ToString
@@ -364,7 +364,7 @@ Public Class Kundenbestellung
             Dim sum As Double = 0
             For Each p In Rechnung.Products
                 ' The total is price times amount per line. For example, 3 x 2.50 gives 7.50.
-                sum = sum + (Convert.ToDouble(p.Preis) * Convert.ToDouble(p.Amount))
+                sum = sum + (p.Preis * p.Amount)
             Next
 
             If (GlobalDbConnection IsNot Nothing) AndAlso GlobalDbConnection.State = ConnectionState.Open Then

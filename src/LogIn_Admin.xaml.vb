@@ -39,13 +39,12 @@ Public Class LogIn_Admin
             DwmIsCompositionEnabled(b)
             If Not b Then Exit Sub
 
-            Dim mainWindowPtr As IntPtr = CType(New System.Windows.Interop.WindowInteropHelper(Me), System.Windows.Interop.WindowInteropHelper).Handle
+            Dim mainWindowPtr As IntPtr = New System.Windows.Interop.WindowInteropHelper(Me).Handle
             If mainWindowPtr = IntPtr.Zero Then Exit Sub
 
             Me.Background = Brushes.Transparent
 
-            Dim mainWindowSrc As HwndSource = HwndSource.FromHwnd(mainWindowPtr)
-            mainWindowSrc.CompositionTarget.BackgroundColor = Colors.Transparent
+            HwndSource.FromHwnd(mainWindowPtr).CompositionTarget.BackgroundColor = Colors.Transparent
 
             Dim margins As New Margins(New Thickness(-1))
             DwmExtendFrameIntoClientArea(mainWindowPtr, margins)

@@ -373,8 +373,7 @@ Partial Public Class MainWindow
     ''' "03.07.". The year is not padded.
     ''' </summary>
     Private Sub RefreshClock()
-        Dim d As New DateTime
-        d = My.Computer.Clock.LocalTime
+        Dim d As DateTime = My.Computer.Clock.LocalTime
         Dim Wochentag As String = "Montag"
         Select Case d.DayOfWeek
             Case DayOfWeek.Monday

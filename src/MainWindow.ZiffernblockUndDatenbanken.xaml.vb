@@ -90,7 +90,7 @@ Partial Public Class MainWindow
                 ' The discount is cut from the current price and rounded to cents. For example,
                 ' 19.99 at 10 % gives 1.999, rounded to 2.00, so the new price is 17.99.
                 ' Math.Round without a mode rounds exact midpoints to the even cent.
-                Dim BruttoVal As Double = (Convert.ToDouble(P.Preis) * PercentVal / 100)
+                Dim BruttoVal As Double = (P.Preis * PercentVal / 100)
                 ' Discounting the same line again compounds. 20.00 with 10 % becomes 18.00, and a
                 ' second 10 % makes it 16.20. The name then gets a second "(10 % Rabatt)" suffix.
                 P.Preis = P.Preis - Math.Round(BruttoVal, 2)
@@ -189,8 +189,7 @@ Partial Public Class MainWindow
     Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click, ButtonKomma.Click, Button9.Click, Button8.Click, Button7.Click, Button6.Click, Button4.Click, Button5.Click, Button3.Click, Button2.Click, Button0.Click
         'definiert
         If ziffernblock_mode = Ziffernblock_Modus.Einkaufen Then
-            Dim btn As New Button()
-            btn = sender
+            Dim btn As Button = sender
             ' SelectedText replaces the current selection. After Cancel has selected the "0", the
             ' first digit therefore overwrites it instead of being appended.
             Me.TextBox_Eingabe.SelectedText = btn.Content.ToString
@@ -202,8 +201,7 @@ Partial Public Class MainWindow
         ElseIf ziffernblock_mode = Ziffernblock_Modus.RechnungWechseln Then
             'nix
         ElseIf ziffernblock_mode = Ziffernblock_Modus.TischVerbinden Then
-            Dim btn As New Button()
-            btn = sender
+            Dim btn As Button = sender
             Me.txt_Gegeben.SelectedText = btn.Content.ToString
             txt_Gegeben.Focus()
             txt_Gegeben.Select(txt_Gegeben.SelectionStart + 1, 0)

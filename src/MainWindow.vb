@@ -75,7 +75,7 @@ Partial Public Class MainWindow
         ' This uses the same formula as AddNewProduct. The bill is saved before the screen
         ' refresh.
         For Each item As Produkt In currentRechnung.Products
-            item.OverAllPrice = CDbl(item.Preis) * item.Amount
+            item.OverAllPrice = item.Preis * item.Amount
         Next
 
         bc.updateBill(currentRechnung.RID, currentRechnung)
@@ -83,8 +83,7 @@ Partial Public Class MainWindow
     End Sub
     ''' <returns>Gibt die nächste Rechnungsnummer zurück.</returns>
     Public Function GetNextRechnungsNummer() As String
-        Dim rcc As New InvoiceCounterControl(GlobalDbConnection)
-        Return rcc.getNextNumber()
+        Return New InvoiceCounterControl(GlobalDbConnection).getNextNumber()
     End Function
     ''' <summary>
     ''' Füge neues Produkt auf einer Rechnung hinzu
@@ -95,7 +94,7 @@ Partial Public Class MainWindow
         ' product untouched. Example: Preis 2.50 and amount 3 give an OverAllPrice of 7.50.
         Dim item = New Produkt(additem.ID, additem.Name, additem.Preis, additem.Beschr, additem.Lager, additem.MwSt, additem.Bild, additem.Erledigt, additem.EKPreis)
         item.Amount = amount
-        item.OverAllPrice = CDbl(item.Preis) * item.Amount
+        item.OverAllPrice = item.Preis * item.Amount
 
         rech.Products.Add(item)
         Return item
@@ -119,7 +118,7 @@ Partial Public Class MainWindow
                     item = AddNewProduct(additem, amount, Rech)
                 Else
                     existingitem.Amount += amount
-                    existingitem.OverAllPrice = CDbl(existingitem.Preis) * existingitem.Amount
+                    existingitem.OverAllPrice = existingitem.Preis * existingitem.Amount
 
                     item = existingitem
                 End If
@@ -152,7 +151,7 @@ Partial Public Class MainWindow
         If GlobalModule.ExistsProductOnBill(additem.ID, New Rechnung("", NewProductsList, False, "dummy", "")) Then
             Dim existingproduct As Produkt = GlobalModule.GetProductOnBill(additem.ID, New Rechnung("", NewProductsList, False, "dummy", ""))
             existingproduct.Amount += amount
-            existingproduct.OverAllPrice = CDbl(existingproduct.Preis) * existingproduct.Amount
+            existingproduct.OverAllPrice = existingproduct.Preis * existingproduct.Amount
 
             item = existingproduct
         Else
@@ -160,7 +159,7 @@ Partial Public Class MainWindow
             ' so the caller's instance changes.
             item = additem
             item.Amount = amount
-            item.OverAllPrice = CDbl(item.Preis) * item.Amount
+            item.OverAllPrice = item.Preis * item.Amount
 
             NewProductsList.Add(item)
         End If
@@ -252,7 +251,7 @@ Partial Public Class MainWindow
         Dim total As Double = 0
         If currentRechnung IsNot Nothing Then
             For Each prod As Produkt In currentRechnung.Products
-                total += CDbl(prod.OverAllPrice)
+                total += prod.OverAllPrice
             Next
         End If
 
@@ -292,7 +291,7 @@ Partial Public Class MainWindow
         ' The values are recomputed before summing so the price label matches the current amounts.
         If currentRechnung IsNot Nothing Then
             For Each prod As Produkt In currentRechnung.Products
-                prod.OverAllPrice = CDbl(prod.Preis) * prod.Amount
+                prod.OverAllPrice = prod.Preis * prod.Amount
             Next
         End If
         lbl_Price.Text = "Preis: " & FormatBetrag(GetCurrentPrice()) & " " & My.Settings.Waehrung

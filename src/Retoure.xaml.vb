@@ -14,7 +14,7 @@ Imports System.Windows.Media.Animation
 Partial Public Class Retoure
     Inherits System.Windows.Window
 
-    Private GlobalDbConnection As New Odbc.OdbcConnection
+    Private GlobalDbConnection As Odbc.OdbcConnection
 
     Private obc As OldBillControl
 

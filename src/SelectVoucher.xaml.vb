@@ -77,18 +77,18 @@ Class SelectVoucher
     ''' </summary>
     Private Sub Execute(v As Gutschein)
         ' Prüfen ob Guthaben vorhanden ist
-        If Convert.ToDouble(v.Betrag) <> 0 Then
+        If v.Betrag <> 0 Then
             ' Prüfen ob Bestellung bezahlt werden kann
             Dim Betrag As Double = 0
-            If Convert.ToDouble(v.Betrag) > MainInstance.ZuZahlen Then
+            If v.Betrag > MainInstance.ZuZahlen Then
                 ' Unter Umständen möchte der Kunde den Restbetrag auszahlen
                 ' Prüfen ob der ZuZahlen-Betrag überhaupt schon mit Gutschein gezahlt werden kann
                 If MainInstance.ZuZahlen < 0 Then
                     ' The bill is already in credit, so the whole balance counts as the rest.
-                    Betrag = Convert.ToDouble(v.Betrag)
+                    Betrag = v.Betrag
                 Else
                     ' Der Gutschein ist höher als der Betrag den es zu zahlen gibt
-                    Betrag = Convert.ToDouble(v.Betrag) - MainInstance.ZuZahlen
+                    Betrag = v.Betrag - MainInstance.ZuZahlen
                 End If
                 ' No is the default answer.
                 If MessageBox.Show("Möchten Sie den Restbetrag in Höhe von " + FormatBetrag(Betrag) + My.Settings.Waehrung + " auszahlen?", "Restbetrag auszahlen?", MessageBoxButton.YesNo,
@@ -155,7 +155,7 @@ Class SelectVoucher
         Dim l As List(Of Produkt) = MainInstance.currentRechnung.Products
         ' l is the current bill's own product list, so this also changes the in-memory bill before
         ' it is saved.
-        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -Convert.ToDouble(gutschein.Betrag), "ID: " + gutschein.VID + " | Rest: " + FormatBetrag(If(gutschein.infinitely, gutschein.Betrag, 0)) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
+        l.Add(New Produkt("GUTSCHEIN", "Eingelöster Gutschein", -gutschein.Betrag, "ID: " + gutschein.VID + " | Rest: " + FormatBetrag(If(gutschein.infinitely, gutschein.Betrag, 0)) + My.Settings.Waehrung, "0", "/", "Images\Daten\voucher.png", False, 0))
         bc.updateBill(MainInstance.currentRechnung.RID, New Rechnung(MainInstance.currentRechnung.RID, l, MainInstance.currentRechnung.ClearAfterPay, MainInstance.currentRechnung.RNr, MainInstance.currentRechnung.Kunde))
 
         ' Vouchers with infinitely set keep their balance and can be redeemed again.
@@ -185,7 +185,7 @@ Class SelectVoucher
         ' Restbetrag berechnen
         Dim Guthaben As Double
         If Not gutschein.infinitely Then
-            Guthaben = Convert.ToDouble(gutschein.Betrag) - MainInstance.ZuZahlen
+            Guthaben = gutschein.Betrag - MainInstance.ZuZahlen
         Else
             Guthaben = gutschein.Betrag
         End If

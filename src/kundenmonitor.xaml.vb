@@ -20,12 +20,12 @@ Public Class Kundenmonitor
     ''' </summary>
     Public Sub Lock(ByVal LockOrUnlock As Boolean)
         If LockOrUnlock Then
-            DirectCast(MainInstance.buttonKMLock, HeaderedItemsControl).Header = "Entsperren"
+            MainInstance.buttonKMLock.Header = "Entsperren"
             Grid_Lock.Visibility = Windows.Visibility.Visible
             Label_Lock.Content = My.Settings.Km_LockText
             islocked = True
         Else
-            DirectCast(MainInstance.buttonKMLock, HeaderedItemsControl).Header = "Sperren"
+            MainInstance.buttonKMLock.Header = "Sperren"
             Grid_Lock.Visibility = Windows.Visibility.Hidden
             islocked = False
         End If
