@@ -124,11 +124,11 @@ Public Class Database_Customer
     ''' gives "0007", while 12345 stays "12345".
     ''' </summary>
     Private Function GetNextID() As String
-        Dim exists As Boolean = False
+        Dim gefunden As Boolean = False
         Dim id As Integer = 0
-        Do While Not exists
+        Do While Not gefunden
             If cc.getCustomer(Format(id, "0000")) Is Nothing Then
-                exists = True
+                gefunden = True
             Else
                 id += 1
             End If
@@ -430,10 +430,10 @@ Public Class Database_Customer
                 Dim kr As New KundenRechnungen(GlobalDbConnection)
                 kr.Owner = Me
                 kr.Title = "Rechnungen von '" & db(ListViewCustomerDatabase.SelectedIndex).Name & "' (" & customer_id & ")"
-                For Each people As String In My.Computer.FileSystem.GetFiles(workingdirectory & "\CustomerBills\" & customer_id)
+                For Each datei As String In My.Computer.FileSystem.GetFiles(workingdirectory & "\CustomerBills\" & customer_id)
                     ' File names use "_" where the shown time has ":", which Windows does not
                     ' allow in file names. For example, "12_30_00" is shown as "12:30:00".
-                    kr.temp.Add(New BenutzerRechnung(System.IO.Path.GetFileName(people).Replace("_", ":"), people))
+                    kr.temp.Add(New BenutzerRechnung(System.IO.Path.GetFileName(datei).Replace("_", ":"), datei))
                 Next
                 kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.temp.Count.ToString
                 kr.kunde = customer_id
@@ -461,8 +461,8 @@ Public Class Database_Customer
                 Dim kr As New KundenRechnungen(GlobalDbConnection)
                 kr.Owner = Me
                 kr.Title = "Rechnungen von '" & SearchResult(ListViewCustomerDatabaseSearch.SelectedIndex).Name & "' (" & customer_id & ")"
-                For Each people As String In My.Computer.FileSystem.GetFiles(workingdirectory & "\CustomerBills\" & customer_id)
-                    kr.temp.Add(New BenutzerRechnung(System.IO.Path.GetFileName(people).Replace("_", ":"), people))
+                For Each datei As String In My.Computer.FileSystem.GetFiles(workingdirectory & "\CustomerBills\" & customer_id)
+                    kr.temp.Add(New BenutzerRechnung(System.IO.Path.GetFileName(datei).Replace("_", ":"), datei))
                 Next
                 kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.temp.Count.ToString
                 kr.kunde = customer_id
@@ -809,8 +809,8 @@ Public Class Database_Customer
         If up = True Then
             ' ID is a string, so the order is textual: "12345" sorts before "9999". Only IDs of
             ' equal length, such as the four-digit ones from GetNextID, keep numeric order.
-            Dim id = From word In InputDB Order By word.ID Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.ID Select word
+            For Each d In q
                 temp.Add(d)
             Next
             ' InputDB is reordered in place rather than replaced, because the ListViews and
@@ -820,8 +820,8 @@ Public Class Database_Customer
                 InputDB.Add(d)
             Next
         Else
-            Dim id = From word In InputDB Order By word.ID Descending Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.ID Descending Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()
@@ -839,8 +839,8 @@ Public Class Database_Customer
     Private Sub SortItName(InputDB As List(Of Kunde), up As Boolean)
         Dim temp As New List(Of Kunde)
         If up = True Then
-            Dim id = From word In InputDB Order By word.Name Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.Name Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()
@@ -848,8 +848,8 @@ Public Class Database_Customer
                 InputDB.Add(d)
             Next
         Else
-            Dim id = From word In InputDB Order By word.Name Descending Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.Name Descending Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()
@@ -865,8 +865,8 @@ Public Class Database_Customer
     Private Sub SortItVName(InputDB As List(Of Kunde), up As Boolean)
         Dim temp As New List(Of Kunde)
         If up = True Then
-            Dim id = From word In InputDB Order By word.Vorname Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.Vorname Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()
@@ -874,8 +874,8 @@ Public Class Database_Customer
                 InputDB.Add(d)
             Next
         Else
-            Dim id = From word In InputDB Order By word.Vorname Descending Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.Vorname Descending Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()
@@ -891,8 +891,8 @@ Public Class Database_Customer
     Private Sub SortItLand(InputDB As List(Of Kunde), up As Boolean)
         Dim temp As New List(Of Kunde)
         If up = True Then
-            Dim id = From word In InputDB Order By word.Land Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.Land Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()
@@ -900,8 +900,8 @@ Public Class Database_Customer
                 InputDB.Add(d)
             Next
         Else
-            Dim id = From word In InputDB Order By word.Land Descending Select word
-            For Each d In id
+            Dim q = From word In InputDB Order By word.Land Descending Select word
+            For Each d In q
                 temp.Add(d)
             Next
             InputDB.Clear()

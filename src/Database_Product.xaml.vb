@@ -91,26 +91,26 @@ Public Class Database_Product
     End Sub
 
     Private Function GetNextID() As String
-        Dim einzelxen As Integer = 0
+        Dim id As Integer = 0
         Dim gefunden As Boolean = False
 
         While Not gefunden
-            If pc.getProduct(Format(einzelxen, "0000")) Is Nothing Then
+            If pc.getProduct(Format(id, "0000")) Is Nothing Then
                 gefunden = True
             Else
-                einzelxen = einzelxen + 1
+                id = id + 1
             End If
 
         End While
 
-        Return Format(einzelxen, "0000")
+        Return Format(id, "0000")
     End Function
 
 
     Public Sub AktualisiereEditCombobox()
         cb_id.Items.Clear()
-        For Each kunde As Produkt In db
-            cb_id.Items.Add(kunde.ID)
+        For Each produkt As Produkt In db
+            cb_id.Items.Add(produkt.ID)
         Next
     End Sub
 

@@ -154,12 +154,12 @@ Public Class Database_Ticket
     ''' </summary>
     Private Function GetNextID() As String
 
-        Dim stillsearching As Boolean = False
+        Dim gefunden As Boolean = False
         Dim counter As Int32 = 0
-        While stillsearching = False
+        While gefunden = False
 
             If tc.getTicket(Format(counter, "0000")) Is Nothing Then
-                stillsearching = True
+                gefunden = True
 
             Else
                 counter += 1

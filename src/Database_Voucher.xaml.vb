@@ -44,15 +44,15 @@ Partial Public Class Database_Voucher
             Dim dwm As Boolean
             DwmIsCompositionEnabled(dwm)
             If dwm Then
-                Dim main As IntPtr = New WindowInteropHelper(Me).Handle
-                If main <> IntPtr.Zero Then
+                Dim hWnd As IntPtr = New WindowInteropHelper(Me).Handle
+                If hWnd <> IntPtr.Zero Then
                     Background = Brushes.Transparent
-                    HwndSource.FromHwnd(main).CompositionTarget.BackgroundColor = Colors.Transparent
+                    HwndSource.FromHwnd(hWnd).CompositionTarget.BackgroundColor = Colors.Transparent
 
                     ' A margin of -1 on every side makes DWM extend the frame over the whole
                     ' client area. The WPF background and the composition target's background are
                     ' made transparent first, since anything painted there would cover the glass.
-                    DwmExtendFrameIntoClientArea(main, New Margins(New Thickness(-1)))
+                    DwmExtendFrameIntoClientArea(hWnd, New Margins(New Thickness(-1)))
                 End If
             End If
 
@@ -316,9 +316,9 @@ Partial Public Class Database_Voucher
     End Sub
 
     Private Sub MarkierteLoeschen()
-        Dim tix As Gutschein
-        For Each tix In ListViewVoucherDatabase.SelectedItems
-            vc.dropVoucher(tix.VID)
+        Dim g As Gutschein
+        For Each g In ListViewVoucherDatabase.SelectedItems
+            vc.dropVoucher(g.VID)
         Next
         RefreshData()
         AktualisiereEditCombobox()
@@ -344,9 +344,9 @@ Partial Public Class Database_Voucher
 
 
     Private Sub MarkierteLoeschenSearch()
-        Dim tix As Gutschein
-        For Each tix In ListViewVoucherDatabaseSearch.SelectedItems
-            vc.dropVoucher(tix.VID)
+        Dim g As Gutschein
+        For Each g In ListViewVoucherDatabaseSearch.SelectedItems
+            vc.dropVoucher(g.VID)
         Next
         ' Same order here: db is reloaded first so the search runs over the new list.
         RefreshData()
@@ -559,7 +559,7 @@ Partial Public Class Database_Voucher
     ''' <summary>
     ''' Prints one page of PrintDB per call. Page PageNumber covers indices PageNumber *
     ''' ItemsPerPage up to ItemsPerPage - 1 beyond that. With 54 per page, the second page
-    ''' (PageNumber 1) covers 54 to 107. Here ende holds the first index and start one past the
+    ''' (PageNumber 1) covers 54 to 107. Here start holds the first index and ende one past the
     ''' last.
     ''' </summary>
     Private Sub doc_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles doc.PrintPage
@@ -577,10 +577,10 @@ Partial Public Class Database_Voucher
         e.Graphics.DrawString("Eingelöst", New System.Drawing.Font("Segoe UI", 12, System.Drawing.FontStyle.Bold), System.Drawing.Brushes.Black, New System.Drawing.PointF(650, ypos))
         ypos += 20
         Dim a As Integer = 0
-        Dim ende As Integer = PageNumber * ItemsPerPage
-        Dim start As Integer = (PageNumber * ItemsPerPage) + ItemsPerPage
+        Dim start As Integer = PageNumber * ItemsPerPage
+        Dim ende As Integer = (PageNumber * ItemsPerPage) + ItemsPerPage
 
-        For a = ende To start - 1
+        For a = start To ende - 1
             ' Ends the last, partly filled page once a reaches PrintDB.Count.
             If a + 1 > PrintDB.Count Then
                 Exit For
@@ -608,17 +608,17 @@ Partial Public Class Database_Voucher
         Dim pvg As PrintVoucher
         For Each voucher In items
             pvg = New PrintVoucher(voucher, "Gutschein", GlobalDbConnection)
-            pvg.dj()
+            pvg.PrintVoucher()
         Next
     End Sub
     Private Sub CM_PrintForCustomer_Click(sender As Object, e As RoutedEventArgs) Handles CM_PrintForCustomer.Click
         If ListViewVoucherDatabase.SelectedItems.Count >= 1 Then
             Dim selectedItems As New List(Of Gutschein)
-            Dim tic As Gutschein
+            Dim g As Gutschein
             ' SelectedItems follows the current selection, so the selection is copied into a fixed
             ' list before printing starts.
-            For Each tic In ListViewVoucherDatabase.SelectedItems
-                selectedItems.Add(tic)
+            For Each g In ListViewVoucherDatabase.SelectedItems
+                selectedItems.Add(g)
             Next
             DoPrintForCustomer(selectedItems)
         Else
@@ -628,9 +628,9 @@ Partial Public Class Database_Voucher
     Private Sub CM_PrintForCustomer_Search_Click(sender As Object, e As RoutedEventArgs) Handles CM_PrintForCustomer_Search.Click
         If ListViewVoucherDatabaseSearch.SelectedItems.Count >= 1 Then
             Dim selectedItems As New List(Of Gutschein)
-            Dim tic As Gutschein
-            For Each tic In ListViewVoucherDatabaseSearch.SelectedItems
-                selectedItems.Add(tic)
+            Dim g As Gutschein
+            For Each g In ListViewVoucherDatabaseSearch.SelectedItems
+                selectedItems.Add(g)
             Next
             DoPrintForCustomer(selectedItems)
         Else
@@ -648,9 +648,9 @@ Partial Public Class Database_Voucher
     Private Sub CM_PrintPreviewCustomer_Click(sender As Object, e As RoutedEventArgs) Handles CM_PrintPreviewCustomer.Click
         If ListViewVoucherDatabase.SelectedItems.Count >= 1 Then
             Dim selectedItems As New List(Of Gutschein)
-            Dim tic As Gutschein
-            For Each tic In ListViewVoucherDatabase.SelectedItems
-                selectedItems.Add(tic)
+            Dim g As Gutschein
+            For Each g In ListViewVoucherDatabase.SelectedItems
+                selectedItems.Add(g)
             Next
             DoPrintPreviewForCustomer(selectedItems)
         Else
@@ -661,9 +661,9 @@ Partial Public Class Database_Voucher
     Private Sub CM_PrintPreviewCustomer_Search_Click(sender As Object, e As RoutedEventArgs) Handles CM_PrintPreviewCustomer_Search.Click
         If ListViewVoucherDatabaseSearch.SelectedItems.Count >= 1 Then
             Dim selectedItems As New List(Of Gutschein)
-            Dim tic As Gutschein
-            For Each tic In ListViewVoucherDatabaseSearch.SelectedItems
-                selectedItems.Add(tic)
+            Dim g As Gutschein
+            For Each g In ListViewVoucherDatabaseSearch.SelectedItems
+                selectedItems.Add(g)
             Next
             DoPrintPreviewForCustomer(selectedItems)
         Else

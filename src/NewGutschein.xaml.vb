@@ -69,7 +69,7 @@ Public Class NewGutschein
             vc.insertVoucher(neuerGutschein)
             If CheckBox_Print.IsChecked = True Then
                 Dim p As New PrintVoucher(neuerGutschein, TextBox_Name.Text, GlobalDbConnection)
-                p.dj()
+                p.PrintVoucher()
             End If
             Dim neueRechnungsposition As New Produkt("+" & GetDateTime(DateFormat.DateAndTime), TextBox_Name.Text & " (ID: " & s_GutscheinText & ")", d_GutscheinPreis, "", "0", "/", s_GutscheinImage, False, d_GutscheinPreis)
             MainInstance.currentRechnung.Products.Add(neueRechnungsposition)

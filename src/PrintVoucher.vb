@@ -38,7 +38,7 @@ Public Class PrintVoucher
     ''' <summary>
     ''' Druckt den Gutschein.
     ''' </summary>
-    Public Sub dj()
+    Public Sub PrintVoucher()
         Ausgeben(Zeilen())
     End Sub
 
