@@ -25,10 +25,9 @@ Public Class Message
         End Set
     End Property
     ''' <summary>
-    ''' ec returns the note text passed as the Message argument; the property name differs from both
-    ''' field and parameter.
+    ''' Text returns the note text passed as the Message argument.
     ''' </summary>
-    Public Property ec() As String
+    Public Property Text() As String
         Get
             Return _Message
         End Get

@@ -12,8 +12,8 @@ Public Class Produkt
     Private _MwSt As String
     Private _Bild As String
     Private _erledigt As Boolean
-    Private _Sum As Double
-    Private _n As Double
+    Private _OverAllPrice As Double
+    Private _Amount As Double
     Private _BestandMarkierung As String
 
     Sub New(ID As String,
@@ -38,8 +38,8 @@ Public Class Produkt
         ' The total starts at the single price because Amount starts at 1. For example, Preis 2.50
         ' gives OverAllPrice 2.50. Nothing in this class updates the total when Amount or Preis
         ' change later, so whoever changes them must also set OverAllPrice.
-        _Sum = Preis
-        _n = 1
+        _OverAllPrice = Preis
+        _Amount = 1
         ' Every new product starts with the green stock flag, whatever Lager holds. The path is
         ' relative, so it must resolve from wherever the image is loaded.
         _BestandMarkierung = "Images\Daten\Bestand\Flag_green.png"
@@ -158,10 +158,10 @@ Public Class Produkt
     ''' </summary>
     Public Property OverAllPrice As Double
         Get
-            Return _Sum
+            Return _OverAllPrice
         End Get
         Set(value As Double)
-            _Sum = value
+            _OverAllPrice = value
         End Set
     End Property
 
@@ -170,10 +170,10 @@ Public Class Produkt
     ''' </summary>
     Public Property Amount As Double
         Get
-            Return _n
+            Return _Amount
         End Get
         Set(value As Double)
-            _n = value
+            _Amount = value
         End Set
     End Property
 

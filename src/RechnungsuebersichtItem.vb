@@ -2,35 +2,35 @@
 ''' One row of the invoice overview. Every value, including price and amount, is held as text.
 ''' </summary>
 Public Class RechnungsuebersichtItem
-    Private _cell0 As String
-    Private _cell1 As String
-    Private _cell2 As String
-    Private _cell3 As String
-    Private _cell4 As String
-    Private _cell5 As String
-    Private _cell6 As String
-    Private _cell7 As String
-    Private _n As String
+    Private _ID As String
+    Private _Name As String
+    Private _Price As String
+    Private _Descr As String
+    Private _Lager As String
+    Private _MwSt As String
+    Private _Pic As String
+    Private _RID As String
+    Private _Amount As String
 
     ''' <summary>
-    ''' The order is fixed: c0 to c5 become ID, Name, Price, Descr, Lager and MwSt, and then come
-    ''' Image, RID and n. All parameters are strings, so swapped arguments still compile.
+    ''' The order is fixed: ID, Name, Price, Descr, Lager and MwSt, and then come Image, RID and
+    ''' Amount. All parameters are strings, so swapped arguments still compile.
     ''' </summary>
-    Sub New(ByVal c0 As String, ByVal c1 As String,
-            ByVal c2 As String, ByVal c3 As String,
-            ByVal c4 As String, ByVal c5 As String,
+    Sub New(ByVal ID As String, ByVal Name As String,
+            ByVal Price As String, ByVal Descr As String,
+            ByVal Lager As String, ByVal MwSt As String,
             ByVal Image As String, ByVal RID As String,
-            ByVal n As String)
+            ByVal Amount As String)
 
-        _cell0 = c0
-        _cell1 = c1
-        _cell2 = c2
-        _cell3 = c3
-        _cell4 = c4
-        _cell5 = c5
-        _cell6 = Image
-        _cell7 = RID
-        _n = n
+        _ID = ID
+        _Name = Name
+        _Price = Price
+        _Descr = Descr
+        _Lager = Lager
+        _MwSt = MwSt
+        _Pic = Image
+        _RID = RID
+        _Amount = Amount
     End Sub
 
     ''' <summary>
@@ -38,10 +38,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property ID As String
         Get
-            Return _cell0
+            Return _ID
         End Get
         Set(value As String)
-            _cell0 = value
+            _ID = value
         End Set
     End Property
 
@@ -50,10 +50,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property Name As String
         Get
-            Return _cell1
+            Return _Name
         End Get
         Set(value As String)
-            _cell1 = value
+            _Name = value
         End Set
     End Property
 
@@ -62,10 +62,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property Price As String
         Get
-            Return _cell2
+            Return _Price
         End Get
         Set(value As String)
-            _cell2 = value
+            _Price = value
         End Set
     End Property
 
@@ -74,10 +74,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property Descr As String
         Get
-            Return _cell3
+            Return _Descr
         End Get
         Set(value As String)
-            _cell3 = value
+            _Descr = value
         End Set
     End Property
 
@@ -86,10 +86,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property Lager As String
         Get
-            Return _cell4
+            Return _Lager
         End Get
         Set(value As String)
-            _cell4 = value
+            _Lager = value
         End Set
     End Property
 
@@ -98,10 +98,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property MwSt As String
         Get
-            Return _cell5
+            Return _MwSt
         End Get
         Set(value As String)
-            _cell5 = value
+            _MwSt = value
         End Set
     End Property
 
@@ -110,10 +110,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property Pic As String
         Get
-            Return _cell6
+            Return _Pic
         End Get
         Set(value As String)
-            _cell6 = value
+            _Pic = value
         End Set
     End Property
 
@@ -122,10 +122,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property RID As String
         Get
-            Return _cell7
+            Return _RID
         End Get
         Set(value As String)
-            _cell7 = value
+            _RID = value
         End Set
     End Property
 
@@ -135,10 +135,10 @@ Public Class RechnungsuebersichtItem
     ''' </summary>
     Public Property Amount As String
         Get
-            Return _n
+            Return _Amount
         End Get
         Set(value As String)
-            _n = value
+            _Amount = value
         End Set
     End Property
 End Class

@@ -2,18 +2,17 @@
 ''' Places a table on the floor plan with the same size and position fields as a quick-access tile.
 ''' </summary>
 Public Class TischuebersichtItem
-    Private _RID As String
+    Private _TID As String
     Private _Height As Integer
     Private _Width As Integer
     Private _X As Integer
     Private _Y As Integer
 
     ''' <summary>
-    ''' The parameter and field are named RID, but they are read and written through TID. Height
-    ''' comes before Width here too.
+    ''' Height comes before Width here too.
     ''' </summary>
-    Sub New(ByVal RID As String, ByVal Height As Integer, ByVal Width As Integer, ByVal X As Integer, ByVal Y As Integer)
-        _RID = RID
+    Sub New(ByVal TID As String, ByVal Height As Integer, ByVal Width As Integer, ByVal X As Integer, ByVal Y As Integer)
+        _TID = TID
         _Height = Height
         _Width = Width
         _X = X
@@ -25,10 +24,10 @@ Public Class TischuebersichtItem
     ''' </summary>
     Public Property TID As String
         Get
-            Return _RID
+            Return _TID
         End Get
         Set(value As String)
-            _RID = value
+            _TID = value
         End Set
     End Property
 

@@ -15,8 +15,8 @@ Public Class NetworkTests
         mc.sendMessage("KASSE1", "Hallo")
         mc.sendMessage("KASSE2", "Grüße, 5 €")
         mc.sendMessage("KASSE1", "Danke")
-        Assert.Equal({"KASSE1: Hallo", "KASSE2: Grüße, 5 €", "KASSE1: Danke"}, mc.getMessagesSince(0).Select(Function(m) m.Name & ": " & m.ec))
-        Assert.Equal("Danke", mc.getMessagesSince(2).Single.ec)
+        Assert.Equal({"KASSE1: Hallo", "KASSE2: Grüße, 5 €", "KASSE1: Danke"}, mc.getMessagesSince(0).Select(Function(m) m.Name & ": " & m.Text))
+        Assert.Equal("Danke", mc.getMessagesSince(2).Single.Text)
         Assert.Empty(mc.getMessagesSince(3))
     End Sub
 
