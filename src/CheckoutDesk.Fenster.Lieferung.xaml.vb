@@ -11,7 +11,7 @@ Public Class Lieferung
     ''' Preview updates from DUD_Amount start only after Loaded; value changes before that are
     ''' ignored.
     ''' </summary>
-    Dim doesitmatters As Boolean = False
+    Dim geladen As Boolean = False
 
     Public Sub New(DbConnection As OdbcConnection)
         InitializeComponent()
@@ -82,7 +82,7 @@ Public Class Lieferung
     End Sub
 
     Private Sub DUD_Amount_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles DUD_Amount.ValueChanged
-        If doesitmatters Then
+        If geladen Then
             Dim p As Produkt = pc.getProduct(Me.TextBox_Name.Text)
             If p IsNot Nothing Then
                 AktualisiereVorhersage(p)
@@ -92,6 +92,6 @@ Public Class Lieferung
     End Sub
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        doesitmatters = True
+        geladen = True
     End Sub
 End Class

@@ -64,22 +64,22 @@ Partial Public Class Einstellungen
         My.Settings.Km_BS = WaehleDatei("Videos (*.wmv;*.mp4;*.avi)|*.wmv;*.mp4;*.avi|Alle Dateien (*.*)|*.*", My.Settings.Km_BS)
     End Sub
 
-    ' Was die offenen Fenster zeigen, ändert sich gleich mit; doesitmatters hält das zurück,
+    ' Was die offenen Fenster zeigen, ändert sich gleich mit; geladen hält das zurück,
     ' solange LoadSettings die Felder füllt. Gespeichert wird es erst mit OK oder Übernehmen.
     Private Sub RadioButton_MainSilver_Click(sender As Object, e As RoutedEventArgs) Handles RadioButton_MainSilver.Click
         MainWindow.ApplySilverTheme()
     End Sub
 
     Private Sub RadioButton_MainBlue_Checked(sender As Object, e As RoutedEventArgs) Handles RadioButton_MainBlue.Checked
-        If doesitmatters Then MainWindow.BlueRibbon()
+        If geladen Then MainWindow.BlueRibbon()
     End Sub
 
     Private Sub RadioButton_MainNight_Checked(sender As Object, e As RoutedEventArgs) Handles RadioButton_MainNight.Checked
-        If doesitmatters Then MainWindow.BlackRibbon()
+        If geladen Then MainWindow.BlackRibbon()
     End Sub
 
     Private Sub CheckBox_MainClock_Changed(sender As Object, e As RoutedEventArgs) Handles CheckBox_MainClock.Checked, CheckBox_MainClock.Unchecked
-        If Not doesitmatters Then Exit Sub
+        If Not geladen Then Exit Sub
         Dim an As Boolean = CheckBox_MainClock.IsChecked
         MainInstance.GroupBox_Uhr.Visibility = If(an, Visibility.Visible, Visibility.Collapsed)
         MainInstance.clock.Enabled = an
@@ -90,7 +90,7 @@ Partial Public Class Einstellungen
     ''' Zeigt den Infotext in ziel; ein leerer blendet ihn aus.
     ''' </summary>
     Private Sub ZeigeInfotext(ByVal ziel As TextBlock, ByVal text As String)
-        If Not doesitmatters Then Exit Sub
+        If Not geladen Then Exit Sub
         ziel.Text = text
         ziel.Visibility = If(text = "", Visibility.Collapsed, Visibility.Visible)
     End Sub
@@ -108,20 +108,20 @@ Partial Public Class Einstellungen
     End Sub
 
     Private Sub TextBox_KM_Sperrtext_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_KM_Sperrtext.TextChanged
-        If doesitmatters Then km.Label_Lock.Content = TextBox_KM_Sperrtext.Text
+        If geladen Then km.Label_Lock.Content = TextBox_KM_Sperrtext.Text
     End Sub
 
     Private Sub TextBox_KB_Lock_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBox_KB_Lock.TextChanged
-        If doesitmatters Then kb.Label_Lock.Content = TextBox_KB_Lock.Text
+        If geladen Then kb.Label_Lock.Content = TextBox_KB_Lock.Text
     End Sub
 
     Private Sub IntegerUpDown_KM_BS_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles IntegerUpDown_KM_BS.ValueChanged
         ' Das Feld gibt Sekunden; ein geleertes lässt den Zeitgeber, wie er ist.
-        If doesitmatters AndAlso IntegerUpDown_KM_BS.Value > 0 Then km.screensaver.Interval = IntegerUpDown_KM_BS.Value * 1000
+        If geladen AndAlso IntegerUpDown_KM_BS.Value > 0 Then km.screensaver.Interval = IntegerUpDown_KM_BS.Value * 1000
     End Sub
 
     Private Sub Slider_KM_BS_Volume_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double)) Handles Slider_KM_BS_Volume.ValueChanged
-        If doesitmatters Then km.MediaElement_Screensaver.Volume = Slider_KM_BS_Volume.Value / 100
+        If geladen Then km.MediaElement_Screensaver.Volume = Slider_KM_BS_Volume.Value / 100
     End Sub
 #End Region
 

@@ -9,7 +9,7 @@ Partial Public Class Einstellungen
 #Region "variables"
     Public window_closed As Boolean = False
 
-    Dim doesitmatters As Boolean = False
+    Dim geladen As Boolean = False
 
 #End Region
 

@@ -359,7 +359,7 @@ Partial Public Class Einstellungen
         LoadSettings()
         ' This is set only after LoadSettings has finished, so anything that reads it sees False
         ' while the controls are still being filled.
-        doesitmatters = True
+        geladen = True
     End Sub
 
     Private Sub Button_Add_Click(sender As Object, e As RoutedEventArgs) Handles Button_Add.Click

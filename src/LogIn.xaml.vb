@@ -72,7 +72,7 @@ Public Class LogIn
         Return False
     End Function
 
-    Private Sub cw(ByVal username As String, Optional ByVal KeyPassLogIn As Boolean = False)
+    Private Sub Anmelden(ByVal username As String, Optional ByVal KeyPassLogIn As Boolean = False)
         GlobalModule.LoggedInWithKeyPass = KeyPassLogIn
         If KeyPassLogIn And My.Settings.KeyPassLogOut Then MainInstance.KeyPass_LogOutWatcher.Start()
         GlobalModule.Eingeloggter_Benutzer = GetUser(username)
@@ -87,7 +87,7 @@ Public Class LogIn
     Private Sub UeberpruefeZugangsdaten()
         If ExistsUser(TextBox_Username.Text) Then
             If IsPasswordCorrect(TextBox_Username.Text, PasswordBox_Password.Password) Then
-                cw(TextBox_Username.Text, False)
+                Anmelden(TextBox_Username.Text, False)
             Else
                 MessageBox.Show("Das eingegebene Kennwort ist falsch.", "Anmeldung fehlgeschlagen", MessageBoxButton.OK, MessageBoxImage.Error)
                 PasswordBox_Password.Clear()
@@ -185,7 +185,7 @@ Public Class LogIn
                     Dim key As String
                     key = My.Computer.FileSystem.ReadAllText(drive.Name + "keypass.cdkp")
                     If ExistsUser(key) Then
-                        cw(key, True)
+                        Anmelden(key, True)
                     End If
                 End If
             Next drive

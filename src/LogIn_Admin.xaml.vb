@@ -57,7 +57,7 @@ Public Class LogIn_Admin
         ExecuteAnims = _ExecuteAnims
     End Sub
 
-    Private Function ExistsUser(ByVal name As String) As Boolean
+    Private Function ExistsAdmin(ByVal name As String) As Boolean
         Dim c As New UserControl(GlobalDbConnection)
         For Each user As Benutzer In c.getUsers
             If user.BenutzerName.ToUpper = name.ToUpper And user.BenutzerRang = "Chef" Then
@@ -88,7 +88,7 @@ Public Class LogIn_Admin
     End Function
 
     Private Sub UeberpruefeZugangsdaten()
-        If ExistsUser(TextBox_Username.Text) Then
+        If ExistsAdmin(TextBox_Username.Text) Then
             If IsPasswordCorrect(TextBox_Username.Text, PasswordBox_Password.Password) Then
                 DialogResult = True
                 Close()
@@ -160,7 +160,7 @@ Public Class LogIn_Admin
             For Each Laufwerk In IO.DriveInfo.GetDrives
                 If My.Computer.FileSystem.FileExists(Laufwerk.Name & "keypass.cdkp") Then
                     Dim pass As String = My.Computer.FileSystem.ReadAllText(Laufwerk.Name & "keypass.cdkp")
-                    If ExistsUser(pass) = True Then
+                    If ExistsAdmin(pass) = True Then
                         DialogResult = True
                         Close()
                     End If

@@ -34,12 +34,12 @@ Partial Public Class MainWindow
         opendialog.Filter = "Schnellzugriff-Tafel|*.cdfa2"
         If (opendialog.ShowDialog = Forms.DialogResult.OK) Then
             Dim c As New ProductShortcutControl(GlobalDbConnection)
-            Dim temp_var As New List(Of SchnellzugriffItem)
-            LoadSchnellzugriff(opendialog.FileName, temp_var)
+            Dim schnellzugriffe As New List(Of SchnellzugriffItem)
+            LoadSchnellzugriff(opendialog.FileName, schnellzugriffe)
             ' The file is read fully before the table is cleared, so a load that throws leaves the
             ' existing board untouched; an empty file clears the board.
             c.dropAll()
-            For Each S As SchnellzugriffItem In temp_var
+            For Each S As SchnellzugriffItem In schnellzugriffe
                 c.insertProductShortcut(S)
             Next
             AktualisiereSchnellzugriffe()
@@ -483,7 +483,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub TextBox_Eingabe_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.TextChangedEventArgs) Handles TextBox_Eingabe.TextChanged
-        Dim x As New ProductControl(GlobalDbConnection)
+        Dim pc As New ProductControl(GlobalDbConnection)
         ' The codes 00 to 03 are checked before any product lookup, so a product whose number is
         ' one of these codes never gets its hint shown.
         If TextBox_Eingabe.Text = "00" Then
@@ -503,7 +503,7 @@ Partial Public Class MainWindow
             ' With IntelliSense off no lookup is done, and every other input shows the default
             ' hint.
             If My.Settings.IntelliSense Then
-                p = x.getProduct(TextBox_Eingabe.Text)
+                p = pc.getProduct(TextBox_Eingabe.Text)
             End If
             If p IsNot Nothing Then
                 ColorTxtEingabeBackground(Media.Brushes.LightBlue)

@@ -90,10 +90,10 @@ Partial Public Class MainWindow
                 ' The discount is cut from the current price and rounded to cents. For example,
                 ' 19.99 at 10 % gives 1.999, rounded to 2.00, so the new price is 17.99.
                 ' Math.Round without a mode rounds exact midpoints to the even cent.
-                Dim BruttoVal As Double = (P.Preis * PercentVal / 100)
+                Dim RabattVal As Double = (P.Preis * PercentVal / 100)
                 ' Discounting the same line again compounds. 20.00 with 10 % becomes 18.00, and a
                 ' second 10 % makes it 16.20. The name then gets a second "(10 % Rabatt)" suffix.
-                P.Preis = P.Preis - Math.Round(BruttoVal, 2)
+                P.Preis = P.Preis - Math.Round(RabattVal, 2)
                 P.Name = P.Name & " (" & Result & " % Rabatt)"
 
                 RefreshOverAllPrice()

@@ -3,7 +3,7 @@ Imports System.Windows.Media.Animation
 Imports Xceed.Wpf.Toolkit
 
 Public Class Schnellzugriff_hinzufuegen
-    Dim doesitmatter As Boolean = False
+    Dim geladen As Boolean = False
     Dim GlobalDbConnection As OdbcConnection
     Dim psc As ProductShortcutControl
 
@@ -30,7 +30,7 @@ Public Class Schnellzugriff_hinzufuegen
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         AktualisiereComboBox()
-        doesitmatter = True
+        geladen = True
         ' Selecting the first entry raises SelectionChanged, which fills the size and position
         ' fields from that product's stored tile or resets them, so the dialog opens showing the
         ' first product's values.
