@@ -433,9 +433,9 @@ Public Class Database_Customer
                 For Each datei As String In My.Computer.FileSystem.GetFiles(workingdirectory & "\CustomerBills\" & customer_id)
                     ' File names use "_" where the shown time has ":", which Windows does not
                     ' allow in file names. For example, "12_30_00" is shown as "12:30:00".
-                    kr.temp.Add(New BenutzerRechnung(System.IO.Path.GetFileName(datei).Replace("_", ":"), datei))
+                    kr.Rechnungen.Add(New BenutzerRechnung(System.IO.Path.GetFileName(datei).Replace("_", ":"), datei))
                 Next
-                kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.temp.Count.ToString
+                kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.Rechnungen.Count.ToString
                 kr.kunde = customer_id
                 kr.ShowDialog()
             Else
@@ -462,9 +462,9 @@ Public Class Database_Customer
                 kr.Owner = Me
                 kr.Title = "Rechnungen von '" & SearchResult(ListViewCustomerDatabaseSearch.SelectedIndex).Name & "' (" & customer_id & ")"
                 For Each datei As String In My.Computer.FileSystem.GetFiles(workingdirectory & "\CustomerBills\" & customer_id)
-                    kr.temp.Add(New BenutzerRechnung(System.IO.Path.GetFileName(datei).Replace("_", ":"), datei))
+                    kr.Rechnungen.Add(New BenutzerRechnung(System.IO.Path.GetFileName(datei).Replace("_", ":"), datei))
                 Next
-                kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.temp.Count.ToString
+                kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.Rechnungen.Count.ToString
                 kr.kunde = customer_id
                 kr.ShowDialog()
             Else

@@ -106,9 +106,9 @@ Partial Public Class MainWindow
             kr.Owner = Me
             kr.Title = "Alte Rechnungen"
             For Each datei As String In IO.Directory.GetFiles(My.Settings.WorkingDirectory & "\OldBills")
-                kr.temp.Add(New BenutzerRechnung(IO.Path.GetFileName(datei).Replace("_", ":"), datei))
+                kr.Rechnungen.Add(New BenutzerRechnung(IO.Path.GetFileName(datei).Replace("_", ":"), datei))
             Next
-            kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.temp.Count.ToString
+            kr.TextBlock_Rechnungen.Text = "Rechnungen: " & kr.Rechnungen.Count.ToString
             kr.ShowDialog()
         End If
     End Sub

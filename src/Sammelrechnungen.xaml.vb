@@ -11,7 +11,7 @@ Public Class Sammelrechnungen
     Dim products As List(Of Produkt)
     Dim GlobalDbConnection As OdbcConnection
     Dim cbc As CollectBillControl
-    Dim temp As New List(Of Rechnung)
+    Dim collectBills As New List(Of Rechnung)
 
     Public Sub New(addproducts As List(Of Produkt), DbConnection As OdbcConnection)
         InitializeComponent()
@@ -26,7 +26,7 @@ Public Class Sammelrechnungen
     ''' Checks only the list loaded at the last refresh, not the database itself.
     ''' </summary>
     Function ExistsSammelRechnung(RID As String) As Boolean
-        For Each sammel In temp
+        For Each sammel In collectBills
             If (sammel.RID = RID) Then
                 Return True
             End If
@@ -35,8 +35,8 @@ Public Class Sammelrechnungen
     End Function
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Me.temp = cbc.getCollectBills()
-        Me.ListView_CollectBills.ItemsSource = temp
+        Me.collectBills = cbc.getCollectBills()
+        Me.ListView_CollectBills.ItemsSource = collectBills
     End Sub
 
     ''' <summary>
@@ -49,9 +49,9 @@ Public Class Sammelrechnungen
             If Not ExistsSammelRechnung(RName) Then
                 Dim insertBill As New Rechnung(RName, New List(Of Produkt), True, MainInstance.GetNextRechnungsNummer(), "")
                 cbc.insertNewCollectBill(insertBill)
-                ' Reloading from the database keeps temp and the list in step after the insert.
-                Me.temp = cbc.getCollectBills()
-                Me.ListView_CollectBills.ItemsSource = temp
+                ' Reloading from the database keeps collectBills and the list in step after the insert.
+                Me.collectBills = cbc.getCollectBills()
+                Me.ListView_CollectBills.ItemsSource = collectBills
                 ListView_CollectBills.Items.Refresh()
             Else
                 Dim failureMsg As String = "Es existiert bereits eine Sammelrechnung mit dem Namen '" + RName + "'."
@@ -62,13 +62,13 @@ Public Class Sammelrechnungen
 
     Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click
         If Me.ListView_CollectBills.SelectedItems.Count = 1 Then
-            ' SelectedIndex maps into temp only because temp is the ItemsSource, so every reload
-            ' must reassign both together.
-            If Me.ExistsSammelRechnung(temp(Me.ListView_CollectBills.SelectedIndex).RID) Then
+            ' SelectedIndex maps into collectBills only because collectBills is the ItemsSource, so
+            ' every reload must reassign both together.
+            If Me.ExistsSammelRechnung(collectBills(Me.ListView_CollectBills.SelectedIndex).RID) Then
                 Dim NextNumberProvider As New InvoiceCounterControl(Me.GlobalDbConnection)
                 ' The products go in under the selected invoice's RID with a new number from the
                 ' invoice counter.
-                cbc.insertCollectBill(New Rechnung(temp(Me.ListView_CollectBills.SelectedIndex).RID, products, True, NextNumberProvider.getNextNumber, ""))
+                cbc.insertCollectBill(New Rechnung(collectBills(Me.ListView_CollectBills.SelectedIndex).RID, products, True, NextNumberProvider.getNextNumber, ""))
                 If Me.CheckBox_Lager.IsChecked = True Then
                     For Each product In products
                         Dim pc As New ProductControl(Me.GlobalDbConnection)
@@ -118,8 +118,8 @@ Public Class Sammelrechnungen
         For Each selected As Rechnung In ListView_CollectBills.SelectedItems
             cbc.dropCollectBill(selected.RID)
         Next
-        Me.temp = cbc.getCollectBills()
-        Me.ListView_CollectBills.ItemsSource = temp
+        Me.collectBills = cbc.getCollectBills()
+        Me.ListView_CollectBills.ItemsSource = collectBills
         ListView_CollectBills.Items.Refresh()
 
     End Sub
@@ -137,7 +137,7 @@ Public Class SammelrechnungenView
 
     Dim GlobalDbConnection As OdbcConnection
     Dim cbc As CollectBillControl
-    Dim temp As New List(Of Rechnung)
+    Dim collectBills As New List(Of Rechnung)
 
     Public Sub New(DbConnection As OdbcConnection)
         InitializeComponent()
@@ -146,7 +146,7 @@ Public Class SammelrechnungenView
     End Sub
 
     Function ExistsSammelRechnung(RID As String) As Boolean
-        For Each sammel In temp
+        For Each sammel In collectBills
             If (sammel.RID = RID) Then
                 Return True
             End If
@@ -155,16 +155,16 @@ Public Class SammelrechnungenView
     End Function
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Me.temp = cbc.getCollectBills()
-        Me.ListView_CollectBills.ItemsSource = temp
+        Me.collectBills = cbc.getCollectBills()
+        Me.ListView_CollectBills.ItemsSource = collectBills
     End Sub
 
     Private Sub buttonMarkierteRechnungenLoeschen_Click(sender As Object, e As RoutedEventArgs) Handles buttonMarkierteRechnungenLoeschen.Click
         For Each selected As Rechnung In ListView_CollectBills.SelectedItems
             cbc.dropCollectBill(selected.RID)
         Next
-        Me.temp = cbc.getCollectBills()
-        Me.ListView_CollectBills.ItemsSource = temp
+        Me.collectBills = cbc.getCollectBills()
+        Me.ListView_CollectBills.ItemsSource = collectBills
         ListView_CollectBills.Items.Refresh()
 
     End Sub
@@ -175,8 +175,8 @@ Public Class SammelrechnungenView
             If Not ExistsSammelRechnung(RName) Then
                 Dim insertBill As New Rechnung(RName, New List(Of Produkt), True, MainInstance.GetNextRechnungsNummer(), "")
                 cbc.insertNewCollectBill(insertBill)
-                Me.temp = cbc.getCollectBills()
-                Me.ListView_CollectBills.ItemsSource = temp
+                Me.collectBills = cbc.getCollectBills()
+                Me.ListView_CollectBills.ItemsSource = collectBills
                 ListView_CollectBills.Items.Refresh()
             Else
                 Dim failureMsg As String = "Es existiert bereits eine Sammelrechnung mit dem Namen '" + RName + "'."
@@ -192,7 +192,7 @@ Public Class SammelrechnungenView
         If Me.ListView_CollectBills.SelectedItems.Count = 1 Then
             ' The invoice is loaded fresh from the database by RID, not taken from the list item,
             ' and stored as the open bill of that name, which RechnungWechseln would otherwise keep.
-            Dim r As Rechnung = cbc.getCollectBill(temp(Me.ListView_CollectBills.SelectedIndex).RID)
+            Dim r As Rechnung = cbc.getCollectBill(collectBills(Me.ListView_CollectBills.SelectedIndex).RID)
             Call New BillControl(GlobalDbConnection).insertBill(r)
             MainInstance.RechnungWechseln(r)
             Me.DialogResult = True

@@ -8,7 +8,7 @@ Imports System.ComponentModel
 
 Public Class KundenRechnungen
     Dim GlobalDbConnection As OdbcConnection
-    Public temp As New List(Of BenutzerRechnung)
+    Public Rechnungen As New List(Of BenutzerRechnung)
     Public kunde As String = ""
     ''' <summary>
     ''' The connection is kept and handed to every opened invoice viewer.
@@ -20,15 +20,15 @@ Public Class KundenRechnungen
     End Sub
     Private Sub ListView_Rechnungen_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ListView_Rechnungen.MouseDoubleClick
         If ListView_Rechnungen.SelectedItems.Count = 1 Then
-            ' "temp" is the ItemsSource, so SelectedIndex addresses it directly. A missing file
+            ' "Rechnungen" is the ItemsSource, so SelectedIndex addresses it directly. A missing file
             ' makes the double-click do nothing.
-            If My.Computer.FileSystem.FileExists(temp(ListView_Rechnungen.SelectedIndex).Path) Then
-                Dim tempRe As Rechnung = LoadAndSaveDatabases.LoadSpecialRechnung2(temp(ListView_Rechnungen.SelectedIndex).Path)
+            If My.Computer.FileSystem.FileExists(Rechnungen(ListView_Rechnungen.SelectedIndex).Path) Then
+                Dim tempRe As Rechnung = LoadAndSaveDatabases.LoadSpecialRechnung2(Rechnungen(ListView_Rechnungen.SelectedIndex).Path)
                 ' The old bills of all customers (kunde "") keep the customer stored with each bill.
                 If kunde <> "" Then tempRe.Kunde = kunde
                 ' Underscores in the file name become colons. The first and third space-separated
                 ' parts form the viewer's date, so a name with fewer parts throws.
-                Dim tempWin As New RechnungViewer(tempRe, GlobalDbConnection, CDate(Path.GetFileName(temp(ListView_Rechnungen.SelectedIndex).Path).Replace("_", ":").Split(" ")(0) & " " & Path.GetFileName(temp(ListView_Rechnungen.SelectedIndex).Path).Replace("_", ":").Split(" ")(2)))
+                Dim tempWin As New RechnungViewer(tempRe, GlobalDbConnection, CDate(Path.GetFileName(Rechnungen(ListView_Rechnungen.SelectedIndex).Path).Replace("_", ":").Split(" ")(0) & " " & Path.GetFileName(Rechnungen(ListView_Rechnungen.SelectedIndex).Path).Replace("_", ":").Split(" ")(2)))
                 tempWin.Owner = Me
                 tempWin.ShowDialog()
             End If
@@ -36,7 +36,7 @@ Public Class KundenRechnungen
     End Sub
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        ' A List raises no change notifications, so later edits to "temp" do not show.
-        ListView_Rechnungen.ItemsSource = temp
+        ' A List raises no change notifications, so later edits to "Rechnungen" do not show.
+        ListView_Rechnungen.ItemsSource = Rechnungen
     End Sub
 End Class
