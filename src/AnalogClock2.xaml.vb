@@ -129,7 +129,7 @@ Partial Public Class AnalogClock
         End Get
         Set(ByVal value As Boolean)
             _DrawDigits = value
-            PictureBoxAnalogueClock_Paint()
+            PaintClock()
         End Set
     End Property
 
@@ -233,7 +233,7 @@ Partial Public Class AnalogClock
         RefreshSizes()
         ReCalcZiffernblatt()
         CalcAndDrawClock()
-        PictureBoxAnalogueClock_Paint()
+        PaintClock()
     End Sub
     Private Sub TimerClock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles TimerClock.Tick
         CalcAndDrawClock()
@@ -281,7 +281,7 @@ Partial Public Class AnalogClock
         sv_min = ZeigerPunkt(min * 6, radius * len_factor_min)
         sv_hrs = ZeigerPunkt(hrs * 30, radius * len_factor_hrs)
 
-        PictureBoxAnalogueClock_Paint()
+        PaintClock()
     End Sub
 
     ''' <summary>
@@ -292,7 +292,7 @@ Partial Public Class AnalogClock
         Return New Point(Math.Sin(DegToRad(180 - angle)) * length, Math.Cos(DegToRad(180 - angle)) * length) + CType(middlePoint, Vector)
     End Function
 
-    Private Sub PictureBoxAnalogueClock_Paint()
+    Private Sub PaintClock()
 
         ' Every call rebuilds all shapes; without clearing, old hands would stay on screen.
         Me.PictureBoxAnalogueClock.Children.Clear()

@@ -42,12 +42,12 @@ Public Class BezahlDetails
         End Sub
     End Structure
     Private Sub ExtendGlass()
-        Dim logic As Boolean
+        Dim compEnabled As Boolean
         ' The empty Catch swallows every failure, including a missing dwmapi.dll, and the window
         ' keeps its normal background.
         Try
-            DwmIsCompositionEnabled(logic)
-            If logic Then
+            DwmIsCompositionEnabled(compEnabled)
+            If compEnabled Then
                 Dim handle As IntPtr = New System.Windows.Interop.WindowInteropHelper(Me).Handle
                 If handle <> IntPtr.Zero Then
                     ' The WPF background and the HwndSource background must both be transparent,

@@ -37,10 +37,10 @@ Public Class Lieferung
             Me.Grid_DoesntExist.Visibility = Windows.Visibility.Hidden
             Me.Grid_Info.Visibility = Windows.Visibility.Visible
             AktualisiereVorhersage(p)
-            Dim lage As Double
+            Dim lager As Double
             ' Only products with numeric stock can be booked, so OK stays disabled for unlimited
             ' stock.
-            If Double.TryParse(p.Lager, lage) Then
+            If Double.TryParse(p.Lager, lager) Then
                 Me.ButtonOK.IsEnabled = True
             Else
                 Me.ButtonOK.IsEnabled = False

@@ -34,11 +34,11 @@ Public Class Code128Content
 
         mReturn.Add(Code128Code.StartCodeForCodeSet(cs))
         For i As Integer = 0 To MyData.Length - 1
-            Dim lastByte As Integer = MyData(i)
+            Dim thisByte As Integer = MyData(i)
             Dim nextByte As Integer = If(MyData.Length > i + 1, MyData(i + 1), -1)
 
             ' HIER BERECHNUNG DER NÄCHSTEN Code128 characters. We pass cs by reference.
-            mReturn.AddRange(Code128Code.CodesForChar(lastByte, nextByte, cs))
+            mReturn.AddRange(Code128Code.CodesForChar(thisByte, nextByte, cs))
         Next
 
         ' The start code weighs 1 and each later code weighs its position. Example: 104, 33, 34

@@ -286,7 +286,7 @@ Public Class Kundenbestellung
             ShowInfoPanel("Ihre Bestellung wurde erfolgreich aufgegeben.")
             ' This must run before Reset and after the adds, so Bezahlen is enabled once the bill
             ' holds products.
-            BezahlButton(ComboBox_Rechnungen.Text)
+            AktualisiereBezahlButton(ComboBox_Rechnungen.Text)
             MainInstance.AktualisiereRechnung()
             Reset()
         Else
@@ -331,7 +331,7 @@ Public Class Kundenbestellung
         AktualisiereRechnungsComboBox()
     End Sub
 
-    Private Sub BezahlButton(ByVal rech As String)
+    Private Sub AktualisiereBezahlButton(ByVal rech As String)
         Dim bc As New BillControl(GlobalDbConnection)
         Dim Rechnung As Rechnung = bc.getBill(rech)
         If Not Rechnung Is Nothing Then
@@ -349,7 +349,7 @@ Public Class Kundenbestellung
         Try
             ' AddedItems is empty when the selection is cleared, for example by Items.Clear on
             ' refresh. Index 0 then throws, and with no bill selected Bezahlen is disabled.
-            BezahlButton(e.AddedItems(0).ToString)
+            AktualisiereBezahlButton(e.AddedItems(0).ToString)
         Catch ex As Exception
             Button_Bezahlen.IsEnabled = False
 

@@ -28,24 +28,24 @@ Public Class ManualEdit
         If Me.ComboBox_Name.Text <> "" Then
             Dim newItem As Produkt
 
-            Dim OpeningType As String = ""
+            Dim NewID As String = ""
             Dim Price As Double = 0
             Dim ImageURL As String = ""
 
             If Me.RadioButton_Aufpreis.IsChecked = True Then
-                OpeningType = "+" & GetDateTime(DateFormat.DateAndTime)
+                NewID = "+" & GetDateTime(DateFormat.DateAndTime)
                 Price = Me.DUD_Price.Value
                 ImageURL = "Images\Other\add.png"
 
             ElseIf Me.RadioButton_Nachlass.IsChecked = True Then
-                OpeningType = "-" & GetDateTime(DateFormat.DateAndTime)
+                NewID = "-" & GetDateTime(DateFormat.DateAndTime)
                 ' Discounts are stored as a negative price. DUD_Price has Minimum 0, so the sign
                 ' comes only from the radio button.
                 Price = - Me.DUD_Price.Value
                 ImageURL = "Images\Other\sub.png"
             End If
 
-            newItem = New Produkt(OpeningType, Me.ComboBox_Name.Text, Price, "", "0", Me.cb_mwst.Text, ImageURL,
+            newItem = New Produkt(NewID, Me.ComboBox_Name.Text, Price, "", "0", Me.cb_mwst.Text, ImageURL,
                                   False, Price)
 
 

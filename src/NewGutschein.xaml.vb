@@ -54,24 +54,24 @@ Public Class NewGutschein
     End Function
 
     Private Sub Execute()
-        Dim s_GutscheinText As String = ""
+        Dim s_GutscheinID As String = ""
         Dim d_GutscheinPreis As Double = 0
         Dim s_GutscheinImage As String = ""
 
-        s_GutscheinText = TextBox_ID.Text
+        s_GutscheinID = TextBox_ID.Text
         d_GutscheinPreis = DUD_Price.Value
         s_GutscheinImage = "Images\Daten\voucher.png"
 
         ' The ID was picked at load and the box stays editable, so it is checked again before
         ' saving.
-        If vc.getVoucher(s_GutscheinText) Is Nothing Then
-            Dim neuerGutschein As New Gutschein(s_GutscheinText, d_GutscheinPreis, TextBox_VonKunde.Text, TextBox_FuerKunde.Text, Now.ToString, "", False)
+        If vc.getVoucher(s_GutscheinID) Is Nothing Then
+            Dim neuerGutschein As New Gutschein(s_GutscheinID, d_GutscheinPreis, TextBox_VonKunde.Text, TextBox_FuerKunde.Text, Now.ToString, "", False)
             vc.insertVoucher(neuerGutschein)
             If CheckBox_Print.IsChecked = True Then
                 Dim p As New PrintVoucher(neuerGutschein, TextBox_Name.Text, GlobalDbConnection)
                 p.PrintVoucher()
             End If
-            Dim neueRechnungsposition As New Produkt("+" & GetDateTime(DateFormat.DateAndTime), TextBox_Name.Text & " (ID: " & s_GutscheinText & ")", d_GutscheinPreis, "", "0", "/", s_GutscheinImage, False, d_GutscheinPreis)
+            Dim neueRechnungsposition As New Produkt("+" & GetDateTime(DateFormat.DateAndTime), TextBox_Name.Text & " (ID: " & s_GutscheinID & ")", d_GutscheinPreis, "", "0", "/", s_GutscheinImage, False, d_GutscheinPreis)
             MainInstance.currentRechnung.Products.Add(neueRechnungsposition)
             MainInstance.AktualisiereRechnung()
             MainInstance.ListViewRechnung.ScrollIntoView(neueRechnungsposition)

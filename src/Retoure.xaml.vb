@@ -92,17 +92,17 @@ Partial Public Class Retoure
 
     Private Sub RefreshRetoureSumme()
         'Retourereingabe checken
-        Dim msNumber As Double = 0
+        Dim retoureSumme As Double = 0
         Dim anyProduct As Boolean = False
         For Each p As Produkt In Me.ListViewRechnung.Items
             ' Each line adds price times return quantity, e.g. Preis 2.50 with Lager "3" adds
             ' 7.50.
-            msNumber += p.Preis * Convert.ToDouble(p.Lager)
+            retoureSumme += p.Preis * Convert.ToDouble(p.Lager)
             If Convert.ToDouble(p.Lager) <> 0 Then
                 anyProduct = True
             End If
         Next
-        Me.TextBlock_Summe.Text = "Retoure-Summe: " & FormatBetrag(msNumber) & " " & My.Settings.Waehrung
+        Me.TextBlock_Summe.Text = "Retoure-Summe: " & FormatBetrag(retoureSumme) & " " & My.Settings.Waehrung
 
         ' Auszahlen- und Gutscheinbutton anpassen
         Me.Button_Auszahlen.IsEnabled = anyProduct

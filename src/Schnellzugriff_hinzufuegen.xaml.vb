@@ -18,8 +18,8 @@ Public Class Schnellzugriff_hinzufuegen
         ComboBox_Rechnungen.Items.Clear()
         Dim PControl As New ProductControl(GlobalDbConnection)
 
-        For Each rech As Produkt In PControl.getProducts("")
-            ComboBox_Rechnungen.Items.Add(rech.ID)
+        For Each p As Produkt In PControl.getProducts("")
+            ComboBox_Rechnungen.Items.Add(p.ID)
         Next
 
     End Sub

@@ -20,7 +20,7 @@ Class SelectVoucher
     Dim vc As VoucherControl
     Dim bc As BillControl
 
-#Region "CustomerDatabase"
+#Region "VoucherDatabase"
 
 
     Public Sub New(DbConnection As OdbcConnection)
