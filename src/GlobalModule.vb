@@ -76,7 +76,7 @@ Partial Public Module GlobalModule
         Return Verkaufslist.Exists(Function(v) v.Datum = Datum AndAlso v.ID = id AndAlso v.Benutzer = user)
     End Function
 
-    Public Function ExistsBarOnDateStatistics(Datum As String, id As String, user As String, method As Integer) As Boolean
+    Public Function ExistsMethodOnDateStatistics(Datum As String, id As String, user As String, method As Integer) As Boolean
         Return GetProductOnDateStatistics(Datum, id, user, method, 0, 0) IsNot Nothing
     End Function
 

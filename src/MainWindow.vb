@@ -565,7 +565,7 @@ Partial Public Class MainWindow
         If ExistsDateOnStatistics(date_time) Then
             If ExistsProductOnDateStatistics(date_time, additem.ID) Then
                 If ExistsUserOnDateStatistics(date_time, additem.ID, User) Then
-                    If ExistsBarOnDateStatistics(date_time, additem.ID, User, method) Then
+                    If ExistsMethodOnDateStatistics(date_time, additem.ID, User, method) Then
                         Dim verkauft As VerkauftesProdukt = GetProductOnDateStatistics(date_time, additem.ID, User, method, additem.Preis, additem.EKPreis)
                         verkauft.amount += amount
                     Else

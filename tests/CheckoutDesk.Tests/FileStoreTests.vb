@@ -194,11 +194,11 @@ Public Class FileStoreTests
         Assert.Equal(Today, Convert.ToDateTime(d))
         Verkaufslist.Add(New VerkauftesProdukt("0001", "Tee", 2.5, 1, d, "anna", 1, "Unbar"))
         ' AddToStatistics adds to the record with the same keys, even after a price change.
-        Assert.True(ExistsDateOnStatistics(d) And ExistsProductOnDateStatistics(d, "0001") And ExistsUserOnDateStatistics(d, "0001", "anna") And ExistsBarOnDateStatistics(d, "0001", "anna", 1))
+        Assert.True(ExistsDateOnStatistics(d) And ExistsProductOnDateStatistics(d, "0001") And ExistsUserOnDateStatistics(d, "0001", "anna") And ExistsMethodOnDateStatistics(d, "0001", "anna", 1))
         GetProductOnDateStatistics(d, "0001", "anna", 1, 3.0, 1.5).amount += 2
         Assert.Equal(3.0, Verkaufslist.Single.amount)
         ' Another method, user, product or day makes a new record.
-        Assert.False(ExistsBarOnDateStatistics(d, "0001", "anna", 0) Or ExistsBarOnDateStatistics(d, "0001", "anna", 3))
+        Assert.False(ExistsMethodOnDateStatistics(d, "0001", "anna", 0) Or ExistsMethodOnDateStatistics(d, "0001", "anna", 3))
         Assert.False(ExistsUserOnDateStatistics(d, "0001", "bob") Or ExistsProductOnDateStatistics(d, "0002") Or ExistsDateOnStatistics("01.01.2000"))
     End Sub
 
